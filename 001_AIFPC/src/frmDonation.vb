@@ -1,3 +1,6 @@
+''' <summary>
+''' Dialog frmMain shows modally once per year and from its menu.
+''' </summary>
 Public Class frmDonation
 
     Private Sub frmDonation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

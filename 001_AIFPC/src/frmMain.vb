@@ -71,6 +71,7 @@ Public Class frmMain
         g_sFS9Path = modFunctions.GetFS9Path
         If g_sFSXPath = "" Then mnuFSXPath.Enabled = False
         If g_sFS9Path = "" Then mnuFS9Path.Enabled = False
+        g_sAppPath = Application.StartupPath & "\"
         g_sINI = New IniFileReader(g_sAppPath & "AIFPC.INI")
         txtOut.Text = g_sINI.GetIniValue("output", "lastoutput", "")
         ' INI values are stored as "True"/"False" text and converted to Boolean implicitly.
@@ -93,7 +94,6 @@ Public Class frmMain
                 txtOut.Items.Add(g_sINI.GetIniValue("OPTIONS", "output" & CStr(i), ""))
             End If
         Next
-        g_sAppPath = Application.StartupPath & "\"
         ' Each line is keyed by its first field, and a repeated key makes Hashtable.Add throw.
         ' Without the file, airport conversion stays off for the session.
         If File.Exists(g_sAppPath & "FS9CHG.txt") Then
@@ -174,7 +174,7 @@ Public Class frmMain
                 chkAP.Enabled = False
                 GroupBox1.Enabled = False
             End If
-            txtFile.Text = g_sFP_File.Substring(g_sFP_File.LastIndexOf("\") + 1)
+            txtFile.Text = g_sFP_File.Substring(g_sFP_File.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         End If
     End Sub
 
@@ -703,10 +703,11 @@ Public Class frmMain
                 Next
                 lstFPs.Add(FPs)
                 g_FPDatabaseFSX(i).Flightleg = g_FPLegFSX
-                ' The record length is the marshalled record size less 2, plus one leg structure
-                ' per leg. Each flightplan index pointer is the previous pointer plus this length,
-                ' so it must equal the bytes SaveFile writes for the record.
-                g_FPDatabaseFSX(i).Recordlen = Marshal.SizeOf(g_FPDatabaseFSX(0)) - 2 + Marshal.SizeOf(g_FPLegFSX(0)) * g_iLegCount
+                ' The record length is the 22 header bytes SaveFile writes (length, plan number,
+                ' aircraft type, 8 registration characters, AI % and repeat/IFR), plus one leg
+                ' structure per leg. Each flightplan index pointer is the previous pointer plus this
+                ' length, so it must equal the bytes SaveFile writes for the record.
+                g_FPDatabaseFSX(i).Recordlen = 22 + Marshal.SizeOf(g_FPLegFSX(0)) * g_iLegCount
                 g_iTotalLeg += g_iLegCount
             Next
             Message(vbCrLf & "Total Legs: " & g_iTotalLeg)
@@ -861,7 +862,7 @@ Public Class frmMain
                 Next
                 lstFPs.Add(FPs)
                 g_FPDatabaseFS9(i).Flightleg = g_FPLegFS9
-                g_FPDatabaseFS9(i).Recordlen = Marshal.SizeOf(g_FPDatabaseFS9(0)) - 2 + Marshal.SizeOf(g_FPLegFS9(0)) * g_iLegCount
+                g_FPDatabaseFS9(i).Recordlen = 22 + Marshal.SizeOf(g_FPLegFS9(0)) * g_iLegCount
                 g_iTotalLeg += g_iLegCount
             Next
             Message(vbCrLf & "Total Legs: " & g_iTotalLeg)
@@ -1370,8 +1371,8 @@ Public Class frmMain
     ''' in the output folder.
     ''' </summary>
     Private Sub DoCompileFP(ByVal sFP_File As String)
-        Dim sPad As String = sFP_File.Substring(0, sFP_File.LastIndexOf("\") + 1)
-        Dim sFP As String = sFP_File.Substring(sFP_File.LastIndexOf("\") + 1)
+        Dim sPad As String = sFP_File.Substring(0, sFP_File.LastIndexOf(Path.DirectorySeparatorChar) + 1)
+        Dim sFP As String = sFP_File.Substring(sFP_File.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         Dim sAircraft As String
         Dim sAirport As String
         txtFile.Text = sFP
@@ -1821,7 +1822,7 @@ Public Class frmMain
         Dim AP() As Integer
         Dim b() As Integer
         Dim bFirst As Boolean = False
-        txtFile.Text = sBGLFile.Substring(sBGLFile.LastIndexOf("\") + 1)
+        txtFile.Text = sBGLFile.Substring(sBGLFile.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         ' "Traffic" is 7 characters, so "Traffic_ABC.bgl" leaves "_ABC". That gives
         ' "Flightplans_ABC.txt", "Airports_ABC.txt" and "Aircraft_ABC.txt". The .bgl replace is
         ' case-sensitive.

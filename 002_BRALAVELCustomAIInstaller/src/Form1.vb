@@ -198,7 +198,7 @@ Public Class Form1
                         ' Cuts the file name off the match, ignoring case. For example,
                         ' "C:\FS9\Addon Scenery\BRALAVEL Custom AI\BRALAVEL Custom AI Setup.ini" gives
                         ' "C:\FS9\Addon Scenery\BRALAVEL Custom AI".
-                        strPath_AI = Mid(pthBRALAVEL_AI, 1, InStr(LCase(pthBRALAVEL_AI), LCase("\BRALAVEL Custom AI Setup.ini")) - 1)
+                        strPath_AI = Mid(pthBRALAVEL_AI, 1, InStr(LCase(pthBRALAVEL_AI), LCase(IO.Path.DirectorySeparatorChar & "BRALAVEL Custom AI Setup.ini")) - 1)
                     Else
                         strPath_AI = strPath_FS & "\Addon Scenery\BRALAVEL Custom AI"
                         MsgBox("BRALAVEL Custom AI for " & strFS & " not found.  The suggested installation folder is ""Addon Scenery\BRALAVEL Custom AI""")

@@ -342,7 +342,7 @@ Public Class Form1
             "scenery", FileIO.SearchOption.SearchTopLevelOnly, "Traffic_BRALAVEL *.bgl")
                 strFile = trFileName
                 My.Computer.FileSystem.CopyFile(strFile, _
-                    "Traffic Files" & Mid(strFile, InStrRev(LCase(strFile), "\scenery") + 8), True)
+                    "Traffic Files" & Mid(strFile, InStrRev(LCase(strFile), IO.Path.DirectorySeparatorChar & "scenery") + 8), True)
             Next
         End If
         ' With traffic disabled, only the save step runs and the scenery folder is left as it is.
@@ -370,7 +370,7 @@ Public Class Form1
                                                      strFileName) Then
                     My.Computer.FileSystem.CopyFile("Traffic Files\" & _
                                                     strFileName, _
-                                                    "Scenery\" & strFileName, True)
+                                                    "scenery\" & strFileName, True)
                 Else
                     strError = "(Airline)"
                 End If
@@ -382,7 +382,7 @@ Public Class Form1
                                                      strFileName) Then
                     My.Computer.FileSystem.CopyFile("Traffic Files\" & _
                                                     strFileName, _
-                                                    "Scenery\" & strFileName, True)
+                                                    "scenery\" & strFileName, True)
                 Else
                     strError = "(Military)"
                 End If
@@ -394,7 +394,7 @@ Public Class Form1
                                                      strFileName) Then
                     My.Computer.FileSystem.CopyFile("Traffic Files\" & _
                                                     strFileName, _
-                                                    "Scenery\" & strFileName, True)
+                                                    "scenery\" & strFileName, True)
                 Else
                     strError = "(GA)"
                 End If
@@ -406,7 +406,7 @@ Public Class Form1
                                                  strFileName) Then
                     My.Computer.FileSystem.CopyFile("Traffic Files\" & _
                                                     strFileName, _
-                                                    "Scenery\" & strFileName, True)
+                                                    "scenery\" & strFileName, True)
                 Else
                     strError = "(Museum)"
                 End If
