@@ -22,9 +22,13 @@ Public Class frmDonation
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim url As String = "https://www.paypal.com/cgi-bin/webscr?cmd=_donations&business=YOUR_PAYPAL_BUTTON_ID&lc=NL&item_name=AIFPC%20Donation&item_number=AIFPC&currency_code=USD&bn=PP%2dDonationsBF%3abtn_donate_LG%2egif%3aNonHosted"
-        ' This relies on .NET Framework's default shell execute to open the URL in the default
-        ' browser.
-        System.Diagnostics.Process.Start(url)
+        ' .NET Framework's default shell execute opens the URL in the default browser. Mono's
+        ' shell execute opens no URL, so there the desktop's xdg-open is started with it.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", url)
+        Else
+            System.Diagnostics.Process.Start(url)
+        End If
         ' Hide leaves the form undisposed, so it can be shown again later.
         Me.Hide()
     End Sub
