@@ -77,14 +77,14 @@ Public Class Form1
         szMsg = ""
         ' Each traffic category name appears in every file name, combined with the FS version read
         ' at load. If any one file is absent, the user is asked whether to continue anyway.
-        If Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (Airline)_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (Military)_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (GA)_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (Museum)_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (VFC-HTAI)_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (VFC-HTAI)_tng_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (VFC)_" & szFSVersion & ".bgl") Or _
-                   Not My.Computer.FileSystem.FileExists("Traffic Files\Traffic_BRALAVEL (VFC)_tng_" & szFSVersion & ".bgl") Then
+        If Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (Airline)_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (Military)_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (GA)_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (Museum)_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (VFC-HTAI)_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (VFC-HTAI)_tng_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (VFC)_" & szFSVersion & ".bgl") Or _
+                   Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (VFC)_tng_" & szFSVersion & ".bgl") Then
             ' OK continues with setup. Cancel returns False.
             If MsgBox("Some of the files used by BRALAVEL Custom AI setup are missing. The folder may be corrupted or files have been removed.  You should re-install BRALAVEL (2007) Custom AI.", vbOKCancel) = vbOK Then
                 CheckFiles = True
@@ -366,11 +366,11 @@ Public Class Form1
             fHTAI = False
             If chkAirline.Checked Then
                 strFileName = "Traffic_BRALAVEL (Airline)_" & szFSVersion & ".bgl"
-                If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                      strFileName) Then
-                    My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                    My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                     strFileName, _
-                                                    "scenery\" & strFileName, True)
+                                                    "scenery/" & strFileName, True)
                 Else
                     strError = "(Airline)"
                 End If
@@ -378,11 +378,11 @@ Public Class Form1
             ' Military: same pattern as Airline.
             If strError = "" And chkMilitary.Checked Then
                 strFileName = "Traffic_BRALAVEL (Military)_" & szFSVersion & ".bgl"
-                If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                      strFileName) Then
-                    My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                    My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                     strFileName, _
-                                                    "scenery\" & strFileName, True)
+                                                    "scenery/" & strFileName, True)
                 Else
                     strError = "(Military)"
                 End If
@@ -390,11 +390,11 @@ Public Class Form1
             ' GA: same pattern as Airline.
             If strError = "" And chkGA.Checked Then
                 strFileName = "Traffic_BRALAVEL (GA)_" & szFSVersion & ".bgl"
-                If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                      strFileName) Then
-                    My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                    My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                     strFileName, _
-                                                    "scenery\" & strFileName, True)
+                                                    "scenery/" & strFileName, True)
                 Else
                     strError = "(GA)"
                 End If
@@ -402,11 +402,11 @@ Public Class Form1
             ' Museum: same pattern as Airline.
             If strError = "" And chkMuseum.Checked Then
                 strFileName = "Traffic_BRALAVEL (Museum)_" & szFSVersion & ".bgl"
-                If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                  strFileName) Then
-                    My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                    My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                     strFileName, _
-                                                    "scenery\" & strFileName, True)
+                                                    "scenery/" & strFileName, True)
                 Else
                     strError = "(Museum)"
                 End If
@@ -503,22 +503,22 @@ Public Class Form1
                     If strError = "" And chkTNG.Checked Then
                         strFileName = "Traffic_BRALAVEL (VFC-HTAI)_tng_" & _
                             szFSVersion & ".bgl"
-                        If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                        If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                              strFileName) Then
-                            My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                            My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                             strFileName, _
-                                                            "scenery\" & strFileName, True)
+                                                            "scenery/" & strFileName, True)
                         Else
                             strError = "(VFC-HTAI)_tng"
                         End If
                     ElseIf strError = "" Then
                         strFileName = "Traffic_BRALAVEL (VFC-HTAI)_" & _
                             szFSVersion & ".bgl"
-                        If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                        If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                              strFileName) Then
-                            My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                            My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                             strFileName, _
-                                                            "scenery\" & strFileName, True)
+                                                            "scenery/" & strFileName, True)
                         Else
                             strError = "(VFC-HTAI)"
                         End If
@@ -526,22 +526,22 @@ Public Class Form1
                 ElseIf strError = "" And chkTNG.Checked Then
                     strFileName = "Traffic_BRALAVEL (VFC)_tng_" & _
                         szFSVersion & ".bgl"
-                    If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                    If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                          strFileName) Then
-                        My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                        My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                         strFileName, _
-                                                        "scenery\" & strFileName, True)
+                                                        "scenery/" & strFileName, True)
                     Else
                         strError = "(VFC)_tng"
                     End If
                 ElseIf strError = "" Then
                     strFileName = "Traffic_BRALAVEL (VFC)_" & _
                         szFSVersion & ".bgl"
-                    If My.Computer.FileSystem.FileExists("Traffic Files\" & _
+                    If My.Computer.FileSystem.FileExists("Traffic Files/" & _
                                                          strFileName) Then
-                        My.Computer.FileSystem.CopyFile("Traffic Files\" & _
+                        My.Computer.FileSystem.CopyFile("Traffic Files/" & _
                                                         strFileName, _
-                                                        "scenery\" & strFileName, True)
+                                                        "scenery/" & strFileName, True)
                     Else
                         strError = "(VFC)"
                     End If
