@@ -1,0 +1,184 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Answers the modal windows that a program opens (message boxes and dialogs) from a WinForms
+''' timer on the test's thread, one answer each in order. An answer is a button's text, or an
+''' Action that handles the window. Message box texts are kept in Messages.
+''' </summary>
+Public Class Answerer
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly m_Answers As New Queue(Of Object)
+    Private ReadOnly m_Timer As New Timer With {.Interval = 50}
+    Private ReadOnly m_Seen As New List(Of Form)
+    Private ReadOnly m_Answered As New List(Of Form)
+
+    Public Sub New(ParamArray answers() As Object)
+        For Each a As Object In answers
+            m_Answers.Enqueue(a)
+        Next
+        AddHandler m_Timer.Tick, AddressOf Tick
+        m_Timer.Start()
+    End Sub
+
+    Public ReadOnly Property Pending As Integer
+        Get
+            Return m_Answers.Count
+        End Get
+    End Property
+
+    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+        m_Seen.RemoveAll(Function(f) Not f.Visible)
+        m_Answered.RemoveAll(Function(f) Not f.Visible)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            ' A window is answered from the tick after it is first seen, once it is laid out.
+            If Not f.Modal Or Not f.Visible Or m_Answered.Contains(f) Then Continue For
+            If Not m_Seen.Contains(f) Then
+                m_Seen.Add(f)
+                Continue For
+            End If
+            Dim answer As Object = If(m_Answers.Count > 0, m_Answers.Peek, "unexpected")
+            Dim button As Button = Nothing
+            If Not TypeOf answer Is Action(Of Form) Then
+                button = Find(Of Button)(f).FirstOrDefault(Function(b) b.Text.Replace("&", "") = CStr(answer))
+                If button IsNot Nothing AndAlso Not button.CanSelect Then Continue For
+            End If
+            If m_Answers.Count > 0 Then m_Answers.Dequeue()
+            m_Answered.Add(f)
+            Dim field As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Messages.Add(If(field Is Nothing, f.Name, CStr(field.GetValue(f))))
+            If TypeOf answer Is Action(Of Form) Then
+                CType(answer, Action(Of Form))(f)
+            ElseIf button Is Nothing Then
+                Messages.Add("no button " & CStr(answer))
+                f.Close()
+            Else
+                button.PerformClick()
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Timer.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' An answer for Mono's file dialog: types each text into its file name box and presses Open.
+    ''' </summary>
+    Public Shared Function PickFile(ParamArray texts() As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim name As ComboBox = Find(Of ComboBox)(f).First(Function(c) c.GetType Is GetType(ComboBox) And c.DropDownStyle = ComboBoxStyle.DropDown)
+                   Dim open As Button = Find(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Open")
+                   For Each t As String In texts
+                       name.Text = t
+                       open.PerformClick()
+                   Next
+               End Sub
+    End Function
+
+    Public Shared Function Find(Of T As Control)(ByVal parent As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each c As Control In parent.Controls
+            If TypeOf c Is T Then found.Add(CType(c, T))
+            found.AddRange(Find(Of T)(c))
+        Next
+        Return found
+    End Function
+End Class
+
+''' <summary>
+''' What the tests share: user actions on controls, temporary folders, registry keys and child
+''' processes.
+''' </summary>
+Public Module Helpers
+    ''' <summary>
+    ''' Clicks a control as the user does: check boxes toggle and raise Click.
+    ''' </summary>
+    Public Sub ClickOn(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' Types a text into a box and leaves it.
+    ''' </summary>
+    Public Sub TypeInto(ByVal c As Control, ByVal text As String)
+        c.Focus()
+        Application.DoEvents()
+        c.Text = text
+        c.FindForm.SelectNextControl(c, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Public Function CallPrivate(ByVal o As Object, ByVal name As String, ParamArray args() As Object) As Object
+        Return o.GetType.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
+    End Function
+
+    Public Function NewFolder() As String
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath, "bralavel-tests", Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(path)
+        Return path
+    End Function
+
+    Public Sub WriteFile(ByVal path As String, ByVal text As String)
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
+        IO.File.WriteAllText(path, text)
+    End Sub
+
+    ''' <summary>
+    ''' Sets (or with Nothing deletes) a value under HKLM, as a program's setup does.
+    ''' </summary>
+    Public Sub SetMachineValue(ByVal key As String, ByVal name As String, ByVal value As String)
+        Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(key)
+        If value Is Nothing Then rk.DeleteValue(name, False) Else rk.SetValue(name, value)
+        rk.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Lays out the stand-in FS9 and FSX folders under a new folder and registers them.
+    ''' </summary>
+    Public Function MakeSimulators() As String
+        Dim root As String = NewFolder()
+        Run("sh", "-c ""'" & IO.Path.Combine(RepoRoot, "stubs", "make-sims") & "' '" & root & "'""")
+        Return root
+    End Function
+
+    Public ReadOnly Property RepoRoot As String
+        Get
+            Return IO.Path.GetFullPath(IO.Path.Combine(Application.StartupPath, "..", "..", "..", ".."))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Runs a command to its end and returns what it printed.
+    ''' </summary>
+    Public Function Run(ByVal file As String, ByVal args As String) As String
+        Dim psi As New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim p As Process = Process.Start(psi)
+        Dim output As String = p.StandardOutput.ReadToEnd
+        p.WaitForExit()
+        Return output
+    End Function
+
+    ''' <summary>
+    ''' Starts a built program with mono in a working folder, for the jobs that end the process.
+    ''' </summary>
+    Public Function StartProgram(ByVal exe As String, ByVal folder As String) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(Application.StartupPath, exe) & """") With {.UseShellExecute = False, .WorkingDirectory = folder}
+        Return Process.Start(psi)
+    End Function
+
+    ''' <summary>
+    ''' Waits for a program's window by its title, then clicks at a point of it, or with no point
+    ''' presses Return in it (a message box's default button).
+    ''' </summary>
+    Public Sub ClickWindow(ByVal title As String, Optional ByVal x As Integer = -1, Optional ByVal y As Integer = 0)
+        Dim id As String = Run("xdotool", "search --sync --onlyvisible --name """ & title & """").Split(ControlChars.Lf)(0)
+        Threading.Thread.Sleep(1500)
+        If x < 0 Then
+            Run("xdotool", "key Return")
+        Else
+            Run("xdotool", "mousemove --window " & id & " " & x & " " & y & " click 1")
+        End If
+    End Sub
+End Module
