@@ -59,8 +59,16 @@ Public Class Answerer
         Next
     End Sub
 
+    ''' <summary>
+    ''' Closes the test's windows and lets them go from the screen.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Dispose()
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            f.Close()
+            f.Dispose()
+        Next
+        Application.DoEvents()
     End Sub
 
     ''' <summary>
@@ -173,7 +181,7 @@ Public Module Helpers
     ''' presses Return in it (a message box's default button).
     ''' </summary>
     Public Sub ClickWindow(ByVal title As String, Optional ByVal x As Integer = -1, Optional ByVal y As Integer = 0)
-        Dim id As String = Run("xdotool", "search --sync --onlyvisible --name """ & title & """").Split(ControlChars.Lf)(0)
+        Dim id As String = Run("xdotool", "search --sync --onlyvisible --maxdepth 1 --name """ & title & """").Split(ControlChars.Lf)(0)
         Threading.Thread.Sleep(1500)
         If x < 0 Then
             Run("xdotool", "key Return")
@@ -181,4 +189,13 @@ Public Module Helpers
             Run("xdotool", "mousemove --window " & id & " " & x & " " & y & " click 1")
         End If
     End Sub
+
+    ''' <summary>
+    ''' Whether a child process ends within 20 seconds; one that doesn't is stopped.
+    ''' </summary>
+    Public Function Ends(ByVal p As Process) As Boolean
+        If p.WaitForExit(20000) Then Return True
+        p.Kill()
+        Return False
+    End Function
 End Module

@@ -49,7 +49,6 @@ Public Class SetupTests
             Assert.StartsWith("Some of the files used by BRALAVEL Custom AI setup are missing.", a.Messages(0))
             Assert.True(f.Visible)
             Assert.False(f.chkAirline.Enabled)
-            f.Close()
         End Using
     End Sub
 
@@ -57,8 +56,8 @@ Public Class SetupTests
     Public Sub ACorruptedSettingsFileEndsTheProgram()
         WriteFile(m_Folder & "/BRALAVEL Custom AI Setup.ini", "AircraftFolder=" & m_Aircraft & vbCrLf & "FSVersion=FS2002")
         Dim p As Process = StartProgram("BRALAVEL Custom AI Setup.exe", m_Folder)
-        ClickWindow("BRALAVEL Custom AI Setup")
-        Assert.True(p.WaitForExit(20000))
+        ClickWindow("^BRALAVEL Custom AI Setup$")
+        Assert.True(Ends(p))
     End Sub
 
     <Fact>
@@ -78,7 +77,6 @@ Public Class SetupTests
             ClickOn(f.chkEnable)
             Assert.False(f.chkHTAI.Enabled Or f.btnSetup.Enabled)
             Assert.Empty(a.Messages)
-            f.Close()
         End Using
     End Sub
 
@@ -95,7 +93,6 @@ Public Class SetupTests
             TypeInto(f.txtPath_HTAI, other)
             Assert.Equal({"The selected folder does not contain HTAI Cessan Single-Props.  Please try again"}, a.Messages)
             Assert.Equal(m_HTAI, f.txtPath_HTAI.Text)
-            f.Close()
         End Using
     End Sub
 
@@ -114,7 +111,6 @@ Public Class SetupTests
             Assert.Equal(2, a.Messages.Count)
             Assert.EndsWith("appears to be corrupted or incomplete.", a.Messages(0))
             Assert.Contains("does not appear to be installed", a.Messages(1))
-            f.Close()
         End Using
     End Sub
 
@@ -130,7 +126,6 @@ Public Class SetupTests
             ClickOn(f.chkTNG)
             f.btnSetup.PerformClick()
             Assert.Equal({"Please confirm that existing traffic files are to be overwritten", "Your BRALAVEL Custom AI traffic files have been successfully reconfigured."}, a.Messages)
-            f.Close()
         End Using
         Assert.Equal({"Traffic_BRALAVEL (Airline)_FSX.bgl", "Traffic_BRALAVEL (VFC-HTAI)_tng_FSX.bgl"}, Scenery)
         Dim ac172 As String = m_Aircraft & "/BRALAVEL-AI_Cessna 172 (HTAI)"
@@ -155,7 +150,6 @@ Public Class SetupTests
             f.btnSetup.PerformClick()
             Assert.Equal({"Traffic_BRALAVEL (VFC-HTAI)_FSX.bgl"}, Scenery)
             Assert.Equal(0, a.Pending)
-            f.Close()
         End Using
     End Sub
 
@@ -174,7 +168,6 @@ Public Class SetupTests
             ClickOn(f.chkMilitary)
             f.btnSetup.PerformClick()
             Assert.Equal("The file ""Traffic_BRALAVEL (Military)_FSX.bgl"" is missing from the BRALAVEL (2007) ""Traffic Files"" folder.  You should re-install BRALAVEL (2007) Custom AI.", a.Messages(3))
-            f.Close()
         End Using
     End Sub
 
@@ -189,7 +182,6 @@ Public Class SetupTests
             ClickOn(f.chkAirline)
             f.btnSetup.PerformClick()
             Assert.Equal(1, a.Messages.Count)
-            f.Close()
         End Using
         Assert.Equal("edited GA", IO.File.ReadAllText(TrafficFile("(GA)")))
         Assert.Equal({"Traffic_BRALAVEL (Airline)_FSX.bgl"}, Scenery)
@@ -200,6 +192,6 @@ Public Class SetupTests
     Public Sub CancelEndsTheProgram()
         Dim p As Process = StartProgram("BRALAVEL Custom AI Setup.exe", m_Folder)
         ClickWindow("^BRALAVEL .2007.$", 322, 339)
-        Assert.True(p.WaitForExit(20000))
+        Assert.True(Ends(p))
     End Sub
 End Class
