@@ -29,13 +29,13 @@ Public Class Answerer
     End Property
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
-        m_Seen.RemoveAll(Function(f) Not f.Visible)
-        m_Answered.RemoveAll(Function(f) Not f.Visible)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
             ' A window is answered from the tick after it is first seen, once it is laid out.
             If Not f.Modal Or Not f.Visible Or m_Answered.Contains(f) Then Continue For
             If Not m_Seen.Contains(f) Then
+                ' A dialog shown again at once (Hide, then ShowDialog) is answered again.
                 m_Seen.Add(f)
+                AddHandler f.VisibleChanged, AddressOf Hidden
                 Continue For
             End If
             Dim answer As Object = If(m_Answers.Count > 0, m_Answers.Peek, "unexpected")
@@ -57,6 +57,14 @@ Public Class Answerer
                 button.PerformClick()
             End If
         Next
+    End Sub
+
+    Private Sub Hidden(ByVal sender As Object, ByVal e As EventArgs)
+        Dim f As Form = CType(sender, Form)
+        If f.Visible Then Return
+        RemoveHandler f.VisibleChanged, AddressOf Hidden
+        m_Seen.Remove(f)
+        m_Answered.Remove(f)
     End Sub
 
     ''' <summary>
@@ -173,6 +181,7 @@ Public Module Helpers
     ''' </summary>
     Public Function StartProgram(ByVal exe As String, ByVal folder As String) As Process
         Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(Application.StartupPath, exe) & """") With {.UseShellExecute = False, .WorkingDirectory = folder}
+        psi.EnvironmentVariables("HOME") = NewFolder()
         Return Process.Start(psi)
     End Function
 
@@ -181,10 +190,10 @@ Public Module Helpers
     ''' presses Return in it (a message box's default button).
     ''' </summary>
     Public Sub ClickWindow(ByVal title As String, Optional ByVal x As Integer = -1, Optional ByVal y As Integer = 0)
-        Dim id As String = Run("xdotool", "search --sync --onlyvisible --maxdepth 1 --name """ & title & """").Split(ControlChars.Lf)(0)
+        Dim id As String = Run("timeout", "20 xdotool search --sync --onlyvisible --maxdepth 1 --name """ & title & """").Split(ControlChars.Lf)(0)
         Threading.Thread.Sleep(1500)
         If x < 0 Then
-            Run("xdotool", "key Return")
+            Run("xdotool", "windowfocus --sync " & id & " key Return")
         Else
             Run("xdotool", "mousemove --window " & id & " " & x & " " & y & " click 1")
         End If

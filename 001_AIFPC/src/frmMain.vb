@@ -216,6 +216,7 @@ Public Class frmMain
                         str.Close()
                         Return False
                     End If
+                    bReplaced = False
                     'If given a found flag check the changed airports for ICAO and replace with new one
                     If chkAP.Checked Then
                         ' FS9CHG.txt lines are keyed by their first field. Fields 1 to 4 give the
@@ -367,11 +368,16 @@ Public Class frmMain
         Do Until str.EndOfStream
             Dim sData As String = str.ReadLine
             ' Only lines starting with "AC#" count. They are ordered by number, so records are
-            ' written in ascending type order. A repeated number makes SortedList.Add throw.
+            ' written in ascending type order. A repeated number stops the compile.
             If sData.ToUpper.StartsWith("AC#") Then
                 'Split AC line into the components
                 Dim sArray() As String = sData.Split(",".ToCharArray)
                 sArray(0) = sArray(0).ToUpper.Replace("AC#", "")
+                If sortAircraft.ContainsKey(CInt(sArray(0))) Then
+                    g_sError = "Duplicate aircraft numbers are found in the aircraft.txt file!" & vbCrLf & "Line that caused the error: " & sData
+                    str.Close()
+                    Return False
+                End If
                 sortAircraft.Add(CInt(sArray(0)), sData)
             End If
         Loop
