@@ -14,8 +14,6 @@ Public Class AIFPCTests
         "AC#2,N172HT,50%,24h,VFR,10:00:00,TNG10:45:00,15,R,0001,X01,11:30:00,12:16:30,15,R,0002,KMIA"}
 
     Public Sub New()
-        SetMachineValue("SOFTWARE\Microsoft\Microsoft Games\Flight Simulator\9.0", "EXE Path", m_Sims & "/FS9")
-        SetMachineValue("SOFTWARE\Microsoft\Microsoft Games\Flight Simulator\10.0", "SetupPath", m_Sims & "/FSX")
         For Each f As String In IO.Directory.GetFiles(IO.Path.Combine(RepoRoot, "example"))
             IO.File.Copy(f, IO.Path.Combine(m_Work, IO.Path.GetFileName(f)))
         Next
@@ -177,26 +175,20 @@ Public Class AIFPCTests
     <Fact>
     Public Sub CompileErrorsGiveTheirMessageAndWriteNoFile()
         Dim original As String = IO.File.ReadAllText(m_Work & "/flightplans_x.txt")
-        Dim cases As New Dictionary(Of String, String) From {
-            {"0%,", "Wrong AI % in flightplan! (0%)"},
-            {"0/25:00,", "Wrong time in flightplan! (0/25:00)"},
-            {",KMIA", "Leg is not a complete leg!"},
-            {"330,F,1236", "Wrong altitude in flightplan! (FL330)"},
-            {"AC#2,", "Aircraft num 'AC#9' not found in aircraft file!"},
-            {"LYPR", "Airport not found in airport file! (ZZZZ)"}}
-        Dim changed As New Dictionary(Of String, String) From {
-            {"0%,", original.Replace("50%,", "0%,")},
-            {"0/25:00,", original.Replace("1/12:00,", "0/25:00,")},
-            {",KMIA", original.Replace(",KMIA", "")},
-            {"330,F,1236", original.Replace("330,F,1236", "FL330,F,1236")},
-            {"AC#2,", original.Replace("AC#2,", "AC#9,")},
-            {"LYPR", original.Replace("LYPR", "ZZZZ")}}
-        For Each c As KeyValuePair(Of String, String) In cases
-            IO.File.WriteAllText(m_Work & "/flightplans_x.txt", changed(c.Key))
+        ' Each case: a text of the example plans, what it becomes, and the error that gives.
+        Dim cases()() As String = {
+            New String() {"50%,", "0%,", "Wrong AI % in flightplan! (0%)"},
+            New String() {"1/12:00,", "0/25:00,", "Wrong time in flightplan! (0/25:00)"},
+            New String() {",KMIA", "", "Leg is not a complete leg!"},
+            New String() {"330,F,1236", "FL330,F,1236", "Wrong altitude in flightplan! (FL330)"},
+            New String() {"AC#2,", "AC#9,", "Aircraft num 'AC#9' not found in aircraft file!"},
+            New String() {"LYPR", "ZZZZ", "Airport not found in airport file! (ZZZZ)"}}
+        For Each c() As String In cases
+            IO.File.WriteAllText(m_Work & "/flightplans_x.txt", original.Replace(c(0), c(1)))
             Using a As New Answerer(Answerer.PickFile(m_Work & "/flightplans_x.txt"), "OK")
                 Dim f As AIFPC.frmMain = Start()
                 Run(f, f.btnCompile)
-                Assert.EndsWith(vbCrLf & vbCrLf & c.Value, a.Messages(1))
+                Assert.EndsWith(vbCrLf & vbCrLf & c(2), a.Messages(1))
                 Assert.Contains("FILE NOT COMPILED: flightplans_x.txt", f.txtMess.Text)
             End Using
         Next
@@ -312,9 +304,8 @@ Public Class AIFPCTests
     Public Sub EndSavesTheSettingsAndQuits()
         Dim folder As String = NewFolder()
         For Each f As String In IO.Directory.GetFiles(Application.StartupPath)
-            If f.Contains("AIFPC") Or f.EndsWith(".dll") Or f.EndsWith("FS9CHG.txt") Then IO.File.Copy(f, IO.Path.Combine(folder, IO.Path.GetFileName(f)))
+            If f.Contains("AIFPC.exe") Or f.EndsWith(".dll") Or f.EndsWith("FS9CHG.txt") Then IO.File.Copy(f, IO.Path.Combine(folder, IO.Path.GetFileName(f)))
         Next
-        IO.File.Delete(IO.Path.Combine(folder, "AIFPC.INI"))
         Dim p As Process = StartProgram(IO.Path.Combine(folder, "AIFPC.exe"), folder)
         ClickWindow("^Support AIFPC$", 154, 359)
         ClickWindow("^AI FP Compiler/Decompiler for FS9/FSX$", 378, 207)

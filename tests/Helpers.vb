@@ -142,20 +142,33 @@ Public Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Sets (or with Nothing deletes) a value under HKLM, as a program's setup does.
+    ''' Sets a value under HKLM, as a program's setup does.
     ''' </summary>
     Public Sub SetMachineValue(ByVal key As String, ByVal name As String, ByVal value As String)
         Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(key)
-        If value Is Nothing Then rk.DeleteValue(name, False) Else rk.SetValue(name, value)
+        rk.SetValue(name, value)
         rk.Close()
     End Sub
 
+    Public Const HTAIKey As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\HTAI Models Cessna Single-Engine Props"
+
     ''' <summary>
-    ''' Lays out the stand-in FS9 and FSX folders under a new folder and registers them.
+    ''' Runs a stand-in script of stubs/ on a folder.
+    ''' </summary>
+    Public Sub RunStub(ByVal name As String, ByVal folder As String)
+        Run("sh", """" & RepoRoot & "/stubs/" & name & """ """ & folder & """")
+    End Sub
+
+    ''' <summary>
+    ''' Lays out the stand-in FS9, FSX and HTAI package under a new folder, and registers them
+    ''' through this process's registry too, so that no key it read before stays stale.
     ''' </summary>
     Public Function MakeSimulators() As String
         Dim root As String = NewFolder()
-        Run("sh", "-c ""'" & IO.Path.Combine(RepoRoot, "stubs", "make-sims") & "' '" & root & "'""")
+        RunStub("make-sims", root)
+        SetMachineValue("SOFTWARE\Microsoft\Microsoft Games\Flight Simulator\9.0", "EXE Path", root & "/FS9")
+        SetMachineValue("SOFTWARE\Microsoft\Microsoft Games\Flight Simulator\10.0", "SetupPath", root & "/FSX")
+        SetMachineValue(HTAIKey, "UninstallString", root & "/HTAI Models Cessna Single-Engine Props\unins000.exe")
         Return root
     End Function
 

@@ -9,9 +9,7 @@ Public Class InstallerTests
     Private ReadOnly m_Package As String = NewFolder()
 
     Public Sub New()
-        SetMachineValue("SOFTWARE\Microsoft\Microsoft Games\Flight Simulator\9.0", "EXE Path", m_Sims & "/FS9")
-        SetMachineValue("SOFTWARE\Microsoft\Microsoft Games\Flight Simulator\10.0", "SetupPath", m_Sims & "/FSX")
-        Run("sh", """" & RepoRoot & "/stubs/make-package"" """ & m_Package & """")
+        RunStub("make-package", m_Package)
         Environment.CurrentDirectory = m_Package
     End Sub
 
@@ -135,8 +133,9 @@ Public Class InstallerTests
 
     <Fact>
     Public Sub InstallingAgainAsksToOverwrite()
-        WriteFile(AIFolder("FS9").Replace("\", "/") & "/BRALAVEL Custom AI Setup.ini", "")
-        WriteFile(AIFolder("FS9").Replace("\", "/") & "/FlightPlans/old.txt", "")
+        Dim fs9 As String = AIFolder("FS9").Replace("\", "/")
+        WriteFile(fs9 & "/BRALAVEL Custom AI Setup.ini", "")
+        WriteFile(fs9 & "/FlightPlans/old.txt", "")
         Using a As New Answerer("Yes", "OK")
             Dim f As BRALAVEL_Custom_AI_Installer.Form1 = Start()
             ClickOn(f.chkPath_AI_FS9)
@@ -144,7 +143,7 @@ Public Class InstallerTests
             Assert.EndsWith(""" and that the earlier version of BRALAVEL Custom AI is to be overwritten.", a.Messages(0))
         End Using
         StopSetupTools()
-        Assert.False(IO.File.Exists(AIFolder("FS9").Replace("\", "/") & "/FlightPlans/old.txt"))
+        Assert.False(IO.File.Exists(fs9 & "/FlightPlans/old.txt"))
     End Sub
 
     <Fact>

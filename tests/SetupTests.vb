@@ -4,14 +4,12 @@
 Public Class SetupTests
     Implements IDisposable
 
-    Private Const HTAIKey As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\HTAI Models Cessna Single-Engine Props"
     Private ReadOnly m_OldDir As String = Environment.CurrentDirectory
     Private ReadOnly m_Folder As String = NewFolder()
     Private ReadOnly m_Aircraft As String = IO.Path.Combine(m_Folder, "Aircraft")
     Private ReadOnly m_HTAI As String = IO.Path.Combine(MakeSimulators(), "HTAI Models Cessna Single-Engine Props")
 
     Public Sub New()
-        SetMachineValue(HTAIKey, "UninstallString", m_HTAI & "\unins000.exe")
         For Each ac As String In {"152", "172"}
             WriteFile(m_Aircraft & "/BRALAVEL-AI_Cessna " & ac & " (HTAI)/BRALAVEL-AI_Aircraft.cfg", "[fltsim.0]" & vbCrLf & "title=BRALAVEL " & ac & vbCrLf)
         Next
