@@ -151,21 +151,34 @@ Public Class SetupTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub AMissingFileIsNamedInTheMessage()
-        IO.File.Delete(m_HTAI & "/Aircraft/HTAI Cessna 172 Skyhawk/HTAI Cessna 172 Skyhawk.air")
-        Using a As New Answerer("Yes", "OK", "Yes", "OK")
+    <Theory>
+    <InlineData("HTAI Cessna 152/Model")>
+    <InlineData("HTAI Cessna 152/HTAI Cessna 152.air")>
+    <InlineData("HTAI Cessna 172 Skyhawk/HTAI Cessna 172 Skyhawk.air")>
+    Public Sub TheFirstMissingHTAIItemIsNamedInTheMessage(ByVal item As String)
+        Dim path As String = m_HTAI & "/Aircraft/" & item
+        If IO.Directory.Exists(path) Then IO.Directory.Delete(path, True) Else IO.File.Delete(path)
+        Using a As New Answerer("Yes", "OK")
             Dim f As DortaRia.Form1 = Start()
             ClickOn(f.chkEnable)
             ClickOn(f.chkVFC)
             ClickOn(f.chkHTAI)
             f.btnSetup.PerformClick()
-            Assert.Equal("The file ""HTAI Cessna 172 Skyhawk\HTAI Cessna 172 Skyhawk.air"" is missing from the HTAI Models Cessna Single-Props ""Aircraft"" folder.  You should re-install BRALAVEL (2007) Custom AI.", a.Messages(1))
+            Assert.Contains(item.Replace("/", "\") & """ is missing from the HTAI Models Cessna Single-Props ""Aircraft"" folder.  You should re-install BRALAVEL (2007) Custom AI.", a.Messages(1))
+            Assert.Empty(Scenery)
+            Assert.True(f.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMissingTrafficFileIsNamedInTheMessage()
+        Using a As New Answerer("Yes", "OK")
+            Dim f As DortaRia.Form1 = Start()
             IO.File.Delete(TrafficFile("(Military)"))
-            ClickOn(f.chkHTAI)
+            ClickOn(f.chkEnable)
             ClickOn(f.chkMilitary)
             f.btnSetup.PerformClick()
-            Assert.Equal("The file ""Traffic_BRALAVEL (Military)_FSX.bgl"" is missing from the BRALAVEL (2007) ""Traffic Files"" folder.  You should re-install BRALAVEL (2007) Custom AI.", a.Messages(3))
+            Assert.Equal("The file ""Traffic_BRALAVEL (Military)_FSX.bgl"" is missing from the BRALAVEL (2007) ""Traffic Files"" folder.  You should re-install BRALAVEL (2007) Custom AI.", a.Messages(1))
         End Using
     End Sub
 

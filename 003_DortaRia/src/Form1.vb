@@ -429,8 +429,8 @@ Public Class Form1
                     Else
                         strError = "folder ""HTAI Cessna 152\Model"""
                     End If
-                    If strError = "" And My.Computer.FileSystem.DirectoryExists( _
-                        txtPath_HTAI.Text & "\Aircraft\HTAI Cessna 152\Model") Then
+                    If strError = "" And My.Computer.FileSystem.FileExists( _
+                        txtPath_HTAI.Text & "\Aircraft\HTAI Cessna 152\HTAI Cessna 152.air") Then
                         My.Computer.FileSystem.CopyFile(txtPath_HTAI.Text & _
                                                         "\Aircraft\" & _
                                                         "HTAI Cessna 152\" & _
@@ -438,7 +438,7 @@ Public Class Form1
                                                         szAircraftFolder & _
                                                         "\BRALAVEL-AI_Cessna 152 (HTAI)\" & _
                                                         "HTAI Cessna 152.air", True)
-                    Else
+                    ElseIf strError = "" Then
                         strError = """file HTAI Cessna 152\HTAI Cessna 152.air"""
                     End If
                     If strError = "" Then
@@ -455,7 +455,7 @@ Public Class Form1
                                             szAircraftFolder & _
                                             "\BRALAVEL-AI_Cessna 172 (HTAI)\Model", _
                                                              True)
-                    Else
+                    ElseIf strError = "" Then
                         strError = _
                             "folder ""HTAI Cessna 172 Skyhawk\Model"""
                     End If
@@ -469,7 +469,7 @@ Public Class Form1
                                            szAircraftFolder & _
                                            "\BRALAVEL-AI_Cessna 172 (HTAI)\" & _
                                            "Model.wheel_pants", True)
-                    Else
+                    ElseIf strError = "" Then
                         strError = _
                             "folder ""HTAI Cessna 172 Skyhawk\Model.wheel_pants"""
                     End If
@@ -486,7 +486,7 @@ Public Class Form1
                                 szAircraftFolder & _
                                 "\BRALAVEL-AI_Cessna 172 (HTAI)\" & _
                                 "HTAI Cessna 152.air", True)
-                    Else
+                    ElseIf strError = "" Then
                         strError = _
                             "file ""HTAI Cessna 172 Skyhawk\" & _
                             "HTAI Cessna 172 Skyhawk.air"""
