@@ -132,14 +132,17 @@ Public Class AIFPCTests
 
     <Fact>
     Public Sub ADecompiledFSXPlanCompilesBackWithoutRenumbering()
-        IO.File.WriteAllLines(m_Work & "/flightplans_x.txt", FSXPlans)
-        IO.File.WriteAllText(m_Work & "/airports_x.txt", IO.File.ReadAllText(m_Work & "/airports_x.txt").Replace("LYPR", "BKPR"))
+        ' A departure on a day boundary, and an airport on the last row of the sector grid.
+        Dim plans() As String = FSXPlans.Select(Function(l) l.Replace("0/12:00:00,0/14:12:03", "1/00:00:00,1/02:12:03").Replace(",12:16:30,", ",@12:16:00,")).ToArray
+        IO.File.WriteAllLines(m_Work & "/flightplans_x.txt", plans)
+        IO.File.WriteAllText(m_Work & "/airports_x.txt", IO.File.ReadAllText(m_Work & "/airports_x.txt").Replace("LYPR", "BKPR").Replace("N25* 57.37'", "S90* 0.00'"))
         Using a As New Answerer(Answerer.PickFile(m_Work & "/flightplans_x.txt"), "OK", Answerer.PickFile(m_Out & "/Traffic_x.bgl"), "OK")
             Dim f As AIFPC.frmMain = Start()
             Run(f, f.btnCompile)
+            CheckTrafficFile("Traffic_x.bgl", 5, 6)
             Run(f, f.btnDecompile)
         End Using
-        Assert.Equal(FSXPlans, Lines("Flightplans_x.txt"))
+        Assert.Equal(plans, Lines("Flightplans_x.txt"))
     End Sub
 
     <Fact>
@@ -175,11 +178,14 @@ Public Class AIFPCTests
     <Fact>
     Public Sub CompileErrorsGiveTheirMessageAndWriteNoFile()
         Dim original As String = IO.File.ReadAllText(m_Work & "/flightplans_x.txt")
-        ' Each case: a text of the example plans, what it becomes, and the error that gives.
+        ' Each case: a text of the example plans, what it becomes, the error that gives, and FS9
+        ' where the case compiles for FS9.
         Dim cases()() As String = {
             New String() {"50%,", "0%,", "Wrong AI % in flightplan! (0%)"},
             New String() {"1/12:00,", "0/25:00,", "Wrong time in flightplan! (0/25:00)"},
+            New String() {"1/12:00,", "1/12:60:00,", "Wrong time in flightplan! (1/12:60:00)"},
             New String() {",KMIA", "", "Leg is not a complete leg!"},
+            New String() {",KMIA", "", "Leg is not a complete leg!", "FS9"},
             New String() {"330,F,1236", "FL330,F,1236", "Wrong altitude in flightplan! (FL330)"},
             New String() {"AC#2,", "AC#9,", "Aircraft num 'AC#9' not found in aircraft file!"},
             New String() {"LYPR", "ZZZZ", "Airport not found in airport file! (ZZZZ)"}}
@@ -187,6 +193,7 @@ Public Class AIFPCTests
             IO.File.WriteAllText(m_Work & "/flightplans_x.txt", original.Replace(c(0), c(1)))
             Using a As New Answerer(Answerer.PickFile(m_Work & "/flightplans_x.txt"), "OK")
                 Dim f As AIFPC.frmMain = Start()
+                f.rbFS9.Checked = c.Length > 3
                 Run(f, f.btnCompile)
                 Assert.EndsWith(vbCrLf & vbCrLf & c(2), a.Messages(1))
                 Assert.Contains("FILE NOT COMPILED: flightplans_x.txt", f.txtMess.Text)

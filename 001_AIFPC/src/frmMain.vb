@@ -106,6 +106,7 @@ Public Class frmMain
                 sArray = sData.Split(",".ToCharArray)
                 HashChg.Add(sArray(0).Trim, sData)
             Loop Until str.EndOfStream
+            str.Close()
         Else
             bchkAP = False
             chkAP.Checked = False
@@ -259,6 +260,7 @@ Public Class frmMain
                 End If
             Catch ex As Exception
                 g_sError = ex.Message & vbCrLf & "Check line " & sData
+                str.Close()
                 Return False
             End Try
         Loop
@@ -733,6 +735,10 @@ Public Class frmMain
                 tsProgress.Value = i
                 tsProgress.Refresh()
                 Dim sArr() As String = sFParr(i).line.Split(",".ToCharArray)
+                If (((sArr.GetLength(0) - 5) Mod 6) <> 0) Then
+                    g_sError = "Leg is not a complete leg!"
+                    Return False
+                End If
                 g_FPDatabaseFS9(i).FlightplanNumber = sFParr(i).num
                 g_FPDatabaseFS9(i).AircraftTypeNumber = CInt(sArr(0).ToUpper.Replace("AC#", "")) - 1
                 ReDim g_FPDatabaseFS9(i).AircraftRegistration(7)
@@ -1097,8 +1103,8 @@ Public Class frmMain
             Next
         Next
         Dim iItem As Integer = 0
-        For sNS = 0 To 255
-            For sEW = 0 To 383
+        For sNS = 0 To 256
+            For sEW = 0 To 384
                 If g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Calculate record lenght
                     g_SectorDatabaseFSX(sEW, sNS).Recordlen = 8 + 12 * (g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count)
@@ -1113,8 +1119,8 @@ Public Class frmMain
         Dim iPointer As Integer = g_iTraf + Marshal.SizeOf(g_SectorIndex(0)) * iItem
         Dim iCount As Integer = 0
         Dim Len As Integer
-        For sNS = 0 To 255
-            For sEW = 0 To 383
+        For sNS = 0 To 256
+            For sEW = 0 To 384
                 If g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Calculate FilePointers
                     If iCount = 0 Then
@@ -2278,16 +2284,16 @@ Public Class frmMain
         Message("", True)
         If bMulti Then
             For i As Integer = 0 To g_aFP_File.GetUpperBound(0)
-                DoCompileFP(g_aFP_File(i))
+                DoCheck(g_aFP_File(i))
             Next
         Else
-            DoCompileFP(g_sFP_File)
+            DoCheck(g_sFP_File)
         End If
     End Sub
 
     Private Function DoCheck(ByVal sFP_File As String) As Boolean
-        Dim strPad As String = sFP_File.Substring(0, sFP_File.LastIndexOf("\") + 1)
-        Dim strFP As String = sFP_File.Substring(sFP_File.LastIndexOf("\") + 1)
+        Dim strPad As String = sFP_File.Substring(0, sFP_File.LastIndexOf(Path.DirectorySeparatorChar) + 1)
+        Dim strFP As String = sFP_File.Substring(sFP_File.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         Dim strAircraft As String
         Dim strAirport As String
         txtFile.Text = strFP

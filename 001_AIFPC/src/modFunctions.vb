@@ -488,7 +488,10 @@ Module modFunctions
             TotHours = CStr(Val(TotHours) + 1)
         End If
 
-        If Val(TotHours) = 24 Then TotHours = "00"
+        If Val(TotHours) = 24 Then
+            TotHours = "00"
+            TotDays = CStr(Val(TotDays) + 1)
+        End If
 
         If TotHours.Length = 1 Then TotHours = "0" + TotHours
         If TotMins.Length = 1 Then TotMins = "0" + TotMins
@@ -732,7 +735,6 @@ Module modFunctions
 
         arrTime = sTime.Split(CType(":", Char))
 
-        If arrTime.Length = 3 Then Return True
         ' A time without ':' is rejected.
         If arrTime.Length = 1 Then Return False
         If arrTime.Length = 2 Then
