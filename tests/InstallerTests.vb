@@ -132,6 +132,21 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
+    Public Sub InstallStopsWhereTheAIFolderCannotBeWritten()
+        WriteFile(m_Sims & "/FS9/Addon Scenery/Taken", "")
+        Using a As New Answerer("OK", "OK", "Yes", "OK")
+            Dim f As BRALAVEL_Custom_AI_Installer.Form1 = Start()
+            ClickOn(f.chkPath_AI_FS9)
+            TypeInto(f.txtPath_AI_FS9, m_Sims & "/FS9/Addon Scenery/Taken")
+            f.btnInstall.PerformClick()
+            Assert.StartsWith("You do not have sufficient privileges to run this installer.", a.Messages(3))
+            Assert.Equal(4, a.Messages.Count)
+            Assert.False(f.btnFinish.Enabled)
+        End Using
+        Assert.Empty(IO.Directory.GetDirectories(m_Sims & "/FS9/Aircraft"))
+    End Sub
+
+    <Fact>
     Public Sub InstallingAgainAsksToOverwrite()
         Dim fs9 As String = AIFolder("FS9").Replace("\", "/")
         WriteFile(fs9 & "/BRALAVEL Custom AI Setup.ini", "")

@@ -228,7 +228,7 @@ Public Class Form1
         If (str <> "") Then strPath = str
 
     End Sub
-    Private Sub CheckFSFolder(ByRef strPath_FS As String, ByVal strPath_FS_old As String, _
+    Private Sub CheckFSFolder(ByRef strPath_FS As String, ByRef strPath_FS_old As String, _
       ByVal strFS As String)
         ' Handles the case when a text box changes
         If ((strPath_FS <> "") And (strPath_FS <> strPath_FS_old)) Then
@@ -242,7 +242,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub CheckAIFolder(ByRef strPath_AI As String, ByVal strPath_AI_old As String, _
+    Private Sub CheckAIFolder(ByRef strPath_AI As String, ByRef strPath_AI_old As String, _
       ByRef flgInstalled_AI As Boolean, ByVal strFS As String)
         ' Handles the case when a text box changes
 
@@ -351,8 +351,9 @@ Public Class Form1
 
     ''' <summary>
     ''' Probes write access by creating and then deleting a test folder under the AI path.
+    ''' Returns False, after the message, when either step fails.
     ''' </summary>
-    Private Sub CheckPrivileges(ByVal strPath_TopFolder As String)
+    Private Function CheckPrivileges(ByVal strPath_TopFolder As String) As Boolean
         If Not (My.Computer.FileSystem.DirectoryExists(strPath_TopFolder & "\BRALAVEL Install Test")) Then
 
             Try
@@ -362,6 +363,7 @@ Public Class Form1
                 MsgBox("You do not have sufficient privileges to run this installer.  Please log on as administrator and try again" & vbCrLf & _
                   "The text of the system error message follows:" & vbCrLf & _
                   exc.Message)
+                Return False
             End Try
         End If
 
@@ -374,9 +376,10 @@ Public Class Form1
             MsgBox("You do not have sufficient privileges to run this installer.  Please log on as administrator and try again" & vbCrLf & _
               "The text of the system error message follows:" & vbCrLf & _
               exc.Message)
+            Return False
         End Try
-
-    End Sub
+        Return True
+    End Function
 
     Private Sub InstallAIFiles(ByVal strPath_FS As String, ByVal strPath_AI As String, _
       ByVal flgInstalled_AI As Boolean, ByVal strPath_Aircraft As String, ByVal strFS As String)
@@ -390,7 +393,7 @@ Public Class Form1
             str1 = str1 & " and that the earlier version of BRALAVEL Custom AI is to be overwritten."
         End If
         If (MsgBox(str1, vbYesNo) = vbYes) Then
-            CheckPrivileges(strPath_AI)
+            If Not CheckPrivileges(strPath_AI) Then Exit Sub
 
             ' Install the files
 

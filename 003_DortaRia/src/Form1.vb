@@ -68,6 +68,8 @@ Public Class Form1
             End
         ElseIf CheckFiles() Then
             HandleEnables()
+        Else
+            End
         End If
     End Sub
 
@@ -300,10 +302,10 @@ Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Writes and then deletes a test file in the current directory. A failure only shows a
-    ''' message, and the caller goes on either way.
+    ''' Writes and then deletes a test file in the current directory. A failure shows a message
+    ''' and returns False, and the caller stops.
     ''' </summary>
-    Private Sub CheckPrivileges()
+    Private Function CheckPrivileges() As Boolean
 
         Try
             My.Computer.FileSystem.WriteAllText("BRALAVEL Custom AI Install Test.txt", _
@@ -313,6 +315,7 @@ Public Class Form1
                    "installer.  Please log on as administrator and try again" & _
                 vbNewLine & "The text of the system error message follows:" & _
                 vbNewLine & objException.Message)
+            Return False
         End Try
         Try
             My.Computer.FileSystem.DeleteFile("BRALAVEL Custom AI Install Test.txt")
@@ -321,14 +324,16 @@ Public Class Form1
                    "installer.  Please log on as administrator and try again" & _
                 vbNewLine & "The text of the system error message follows:" & _
                 vbNewLine & objException.Message)
+            Return False
         End Try
-    End Sub
+        Return True
+    End Function
 
     Private Sub btnSetupClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetup.Click
         Dim strFileName As String
         Dim trFileName As String
 
-        CheckPrivileges()
+        If Not CheckPrivileges() Then Exit Sub
         ' GetFiles throws if "scenery" does not exist, so the folder is created first.
         If My.Computer.FileSystem.DirectoryExists("scenery") Then
         Else
