@@ -5,7 +5,7 @@ Public Class frmMain
 
 #Region "Global variables"
     Public g_sAppPath As String
-    Public g_sFP_File As String
+    Public g_sFP_File As String = ""
     Public g_aFP_File() As String
     Public g_sBGL_File As String
     Public g_iAirportCount As Integer
