@@ -187,6 +187,7 @@ Public Class AIFPCTests
             New String() {",KMIA", "", "Leg is not a complete leg!"},
             New String() {",KMIA", "", "Leg is not a complete leg!", "FS9"},
             New String() {"330,F,1236", "FL330,F,1236", "Wrong altitude in flightplan! (FL330)"},
+            New String() {"330,F,1236", "FL330,F,1236", "Wrong altitude in flightplan! (FL330)", "FS9"},
             New String() {"AC#2,", "AC#9,", "Aircraft num 'AC#9' not found in aircraft file!"},
             New String() {"LYPR", "ZZZZ", "Airport not found in airport file! (ZZZZ)"}}
         For Each c() As String In cases

@@ -846,7 +846,7 @@ Public Class frmMain
                     g_FPLegFS9(g_iLegCount).ICAO3 = valu(2)
 
                     If valu.GetUpperBound(0) = 3 Then g_FPLegFS9(g_iLegCount).ICAO4 = valu(3) Else g_FPLegFS9(g_iLegCount).ICAO4 = ""
-                    Dim iAltitude As Integer = CInt(sArr(j + 2))
+                    Dim iAltitude As Integer = Val(sArr(j + 2))
                     If iAltitude = 0 Then
                         g_sError = "Wrong altitude in flightplan! (" & sArr(j + 2) & ")"
                         Return False
