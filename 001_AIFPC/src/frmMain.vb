@@ -30,9 +30,9 @@ Public Class frmMain
     ''' <summary>
     ''' Upper bounds 384 and 256 give 385 east-west by 257 north-south cells, indexed (EW, NS).
     ''' </summary>
-    Public g_SectorDatabaseFSX(384, 256) As structTraffic_Sector_DatabaseFSX
+    Public g_SectorDatabaseFSX(EW_SECTORS, NS_SECTORS) As structTraffic_Sector_DatabaseFSX
     Public g_SectorCrossFS9() As structSector_CrossingFSX
-    Public g_SectorDatabaseFS9(384, 256) As structTraffic_Sector_DatabaseFS9
+    Public g_SectorDatabaseFS9(EW_SECTORS, NS_SECTORS) As structTraffic_Sector_DatabaseFS9
     Public g_SectorIndex() As structTraffic_Sector_Index_Entry
     Public lstFPs As New List(Of FlightPlan)
     Public FPs As FlightPlan
@@ -285,7 +285,7 @@ Public Class frmMain
                     If ch.GetLength(0) = 4 Then g_AirportDatabase(i).ICAO4 = ch(3) Else g_AirportDatabase(i).ICAO4 = ""
                     ' Converts feet to metres, rounded to the nearest metre: 1000 ft / 3.280839895
                     ' = 304.8, plus 0.5, truncated gives 305.
-                    g_AirportDatabase(i).Elevation = Fix(CSng(CDbl(.sAlt) / 3.280839895) + 0.5)
+                    g_AirportDatabase(i).Elevation = Fix(CSng(CDbl(.sAlt) / FEET_PER_METRE) + 0.5)
                     g_AirportDatabase(i).LatLong = LatLonToPseudo(Airport)
                     i += 1
                 End With
@@ -899,8 +899,8 @@ Public Class frmMain
         Dim j As Integer
         ' The grid has 385 east-west by 257 north-south cells. Each cell gets an empty crossing
         ' list before the plans are traced.
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 'Clear arrays
                 Sector.NSCoord = CShort(sNS)
                 Sector.EWCoord = CShort(sEW)
@@ -1006,7 +1006,7 @@ Public Class frmMain
                         Dim iDep As Integer = CInt(TimeStringToSeconds(Leg.DeptTime, -1, False))
                         Dim iLegTime As Integer
                         If iArr < iDep Then
-                            iLegTime = iArr - iDep + 86400
+                            iLegTime = iArr - iDep + SECONDS_PER_DAY
                         Else
                             iLegTime = iArr - iDep
                         End If
@@ -1081,8 +1081,8 @@ Public Class frmMain
                 End If
             Next
         Next
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 If g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Remove sectors where entry and exit are the same
                     Dim i As Integer = 0
@@ -1103,8 +1103,8 @@ Public Class frmMain
             Next
         Next
         Dim iItem As Integer = 0
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 If g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Calculate record lenght
                     g_SectorDatabaseFSX(sEW, sNS).Recordlen = 8 + 12 * (g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count)
@@ -1119,8 +1119,8 @@ Public Class frmMain
         Dim iPointer As Integer = g_iTraf + Marshal.SizeOf(g_SectorIndex(0)) * iItem
         Dim iCount As Integer = 0
         Dim Len As Integer
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 If g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Calculate FilePointers
                     If iCount = 0 Then
@@ -1151,8 +1151,8 @@ Public Class frmMain
         Dim sNS As Integer
         Dim Sector As structSector
         Dim j As Integer
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 'Clear arrays
                 Sector.NSCoord = CShort(sNS)
                 Sector.EWCoord = CShort(sEW)
@@ -1253,7 +1253,7 @@ Public Class frmMain
                         Dim iDep As Integer = CInt(TimeStringToSeconds(Leg.DeptTime, -1, False))
                         Dim iLegTime As Integer
                         If iArr < iDep Then
-                            iLegTime = iArr - iDep + 86400
+                            iLegTime = iArr - iDep + SECONDS_PER_DAY
                         Else
                             iLegTime = iArr - iDep
                         End If
@@ -1319,8 +1319,8 @@ Public Class frmMain
                 End If
             Next
         Next
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 If g_SectorDatabaseFS9(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Remove sectors where entry and exit are the same
                     Dim i As Integer = 0
@@ -1339,8 +1339,8 @@ Public Class frmMain
             Next
         Next
         Dim iItem As Integer = 0
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 If g_SectorDatabaseFS9(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Calculate record lenght
                     g_SectorDatabaseFS9(sEW, sNS).Recordlen = 8 + 8 * (g_SectorDatabaseFS9(sEW, sNS).SectorCrossingList.Count)
@@ -1352,8 +1352,8 @@ Public Class frmMain
         Dim iPointer As Integer = g_iTraf + Marshal.SizeOf(g_SectorIndex(0)) * iItem
         Dim iCount As Integer = 0
         Dim Len As Integer
-        For sNS = 0 To 256
-            For sEW = 0 To 384
+        For sNS = 0 To NS_SECTORS
+            For sEW = 0 To EW_SECTORS
                 If g_SectorDatabaseFS9(sEW, sNS).SectorCrossingList.Count <> 0 Then
                     'Calculate FilePointers
                     If iCount = 0 Then
@@ -1690,13 +1690,13 @@ Public Class frmMain
         tsMess.Text = "Writing Sector data"
         StatusStrip1.Refresh()
         If rbFSX.Checked Then
-            tsProgress.Maximum = 256
-            For sNS As Integer = 0 To 256
+            tsProgress.Maximum = NS_SECTORS
+            For sNS As Integer = 0 To NS_SECTORS
                 tsProgress.Value = sNS
                 StatusStrip1.Refresh()
                 Application.DoEvents()
                 Dim sEW As Integer
-                For sEW = 0 To 384
+                For sEW = 0 To EW_SECTORS
                     If g_SectorDatabaseFSX(sEW, sNS).SectorCrossingList.Count <> 0 Then
                         FilePut(1, g_SectorDatabaseFSX(sEW, sNS).Recordlen)
                         FilePut(1, g_SectorDatabaseFSX(sEW, sNS).Sector)
@@ -1712,13 +1712,13 @@ Public Class frmMain
                 Next
             Next
         Else 'if FS9
-            tsProgress.Maximum = 256
-            For sNS As Integer = 0 To 256
+            tsProgress.Maximum = NS_SECTORS
+            For sNS As Integer = 0 To NS_SECTORS
                 tsProgress.Value = sNS
                 StatusStrip1.Refresh()
                 Application.DoEvents()
                 Dim sEW As Integer
-                For sEW = 0 To 384
+                For sEW = 0 To EW_SECTORS
                     If g_SectorDatabaseFS9(sEW, sNS).SectorCrossingList.Count <> 0 Then
                         FilePut(1, g_SectorDatabaseFS9(sEW, sNS).Recordlen)
                         FilePut(1, g_SectorDatabaseFS9(sEW, sNS).Sector)

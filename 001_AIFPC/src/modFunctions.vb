@@ -61,7 +61,7 @@ Module modFunctions
         Call DistanceAndHeading(StartP, EndP, iDistance, iHeading)
         ' The distance is in nautical miles, so this is miles per second. For example, 450 knots
         ' over 900 nm gives 7200 s.
-        iTime = CruiseSpeed / 3600
+        iTime = CruiseSpeed / SECONDS_PER_HOUR
         iArrivalSeconds = CType(Fix(iDistance / iTime), UInteger)
         ' Every leg gets the fixed 15-minute ground time added on top of the flight time.
         iDeptTimeEnd = CType(iDeptSeconds + CType(iArrivalSeconds, Long) + FS_FIXED_GROUND_TIME, UInteger)
@@ -133,7 +133,7 @@ Module modFunctions
         EndP = LatLonDegToRad(CType(hAirportHash(EndICAO), structAirports))
 
         Call DistanceAndHeading(StartP, EndP, iDistance, iHeading)
-        iTime = CruiseSpeed / 3600
+        iTime = CruiseSpeed / SECONDS_PER_HOUR
         iArrivalSeconds = CType(Fix(iDistance / iTime), UInteger)
         iDeptTimeEnd = CType(iDeptSeconds + iArrivalSeconds + FS_FIXED_GROUND_TIME, Integer)
 
@@ -437,7 +437,7 @@ Module modFunctions
         Dim tAISort As New strucFS9_AI_Time
 
         iDeptSeconds = CType(iTime, Integer)
-        If iDeptSeconds > 604800 Then iDeptSeconds -= 604800
+        If iDeptSeconds > SECONDS_PER_WEEK Then iDeptSeconds -= SECONDS_PER_WEEK
 
         iDeptTimeStartB = RepeatHours(Repeat) * SECONDS_PER_HOUR
         iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iDeptTimeStartB), Long)
@@ -641,7 +641,7 @@ Module modFunctions
     Public Function CalculateMileStoneTime(CruiseSpeed As UInteger, DepartTime As Integer, Distance As Double) As UInteger
         Dim iHours As Double, iSeconds As UInteger
 
-        iHours = CruiseSpeed / 3600
+        iHours = CruiseSpeed / SECONDS_PER_HOUR
         iSeconds = CType(Fix(Distance / iHours), UInteger)
 
         Return CType(DepartTime + iSeconds + FS_FIXED_GROUND_TIME, UInteger)
@@ -655,8 +655,8 @@ Module modFunctions
     Public Function CalculateLegCruiseSpeed(TravelTime As UInteger, Distance As Double, CruiseSpeed As Integer) As Integer
         Dim Speed As Double, iNewTime As UInteger
         If TravelTime > FS_FIXED_GROUND_TIME * 2 Then
-            iNewTime = CType(TravelTime - 1800, UInteger)
-            Speed = Distance / iNewTime * 3600
+            iNewTime = CType(TravelTime - FS_FIXED_GROUND_TIME * 2, UInteger)
+            Speed = Distance / iNewTime * SECONDS_PER_HOUR
             Return CType(Fix(Speed + 0.5), Integer)
         Else
             Return CruiseSpeed
