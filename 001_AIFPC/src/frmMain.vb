@@ -239,7 +239,7 @@ Public Class frmMain
                     struct.sLat = sArray(1)
                     struct.sLon = sArray(2)
                     struct.sAlt = Val(sArray(3)).ToString
-                    struct.LatLon = SplitLatLon(CStr(sArray(1)), CStr(sArray(2)))
+                    struct.LatLon = SplitLatLon(sArray(1), sArray(2))
                     Try
                         hAirportHash.Add(sArray(0).Trim, struct)
                     Catch ex As ArgumentException
@@ -585,7 +585,7 @@ Public Class frmMain
                 Else
                     FPs.Percent = sArr(2)
                 End If
-                FPs.Repeat = CStr(CInt(iRepeat))
+                FPs.Repeat = CStr(iRepeat)
                 FPs.IFR = sArr(4)
 
                 iLegCount = (sArr.Length - 5) / 6
@@ -681,7 +681,6 @@ Public Class frmMain
                         g_sError = "Wrong altitude in flightplan! (" & sArr(j + 2) & ")"
                         Return False
                     End If
-                    iAltitude = iAltitude
                     Dim iFN As Integer = Val(sArr(j + 4))
                     ' The shift leaves bits 0-9 free for the altitude.
                     iFN <<= 10
@@ -791,7 +790,7 @@ Public Class frmMain
                 Else
                     FPs.Percent = sArr(2)
                 End If
-                FPs.Repeat = CStr(CInt(iRepeat))
+                FPs.Repeat = CStr(iRepeat)
                 FPs.IFR = sArr(4)
 
                 iLegCount = CInt((sArr.Length - 5) / 6)
@@ -851,7 +850,6 @@ Public Class frmMain
                         g_sError = "Wrong altitude in flightplan! (" & sArr(j + 2) & ")"
                         Return False
                     End If
-                    iAltitude = iAltitude
                     Dim iFN As Integer = CInt(Val(sArr(j + 4)))
                     iFN <<= 10
                     'Bit 11 = Use FL T/F
@@ -1833,7 +1831,6 @@ Public Class frmMain
         Dim acList(0) As AC
         Dim AP() As Integer
         Dim b() As Integer
-        Dim bFirst As Boolean = False
         txtFile.Text = sBGLFile.Substring(sBGLFile.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         ' "Traffic" is 7 characters, so "Traffic_ABC.bgl" leaves "_ABC". That gives
         ' "Flightplans_ABC.txt", "Airports_ABC.txt" and "Aircraft_ABC.txt". The .bgl replace is
@@ -1916,8 +1913,6 @@ Public Class frmMain
                 ' 5 decimals.
                 Dim dLat As Double = lLat * 90 / 10001750
                 Dim dLon As Double = lLon * 360 / 4294967296
-                Dim dLattmp As Double = Fix(lLat * 90 / 10001750 * 100000)
-                Dim dLontmp As Double = Fix(lLon * 360 / 4294967296 * 100000)
                 dLon = (Fix(dLon * 100000)) / 100000
                 dLat = (Fix(dLat * 100000)) / 100000
                 Dim ialt As Integer = r.ReadInt32
@@ -2024,12 +2019,8 @@ Public Class frmMain
             For iFPi = 0 To FP.GetUpperBound(0)
                 tsProgress.Value = iFPi
                 tsProgress.Refresh()
-                Dim sRepeat As String
                 Dim sWkDays As String
-                Dim sName As String
                 Dim sRep As String
-                Dim sACNum As String
-                Dim sHead As String
                 Dim sACT As String
                 Dim sFM As String
                 r.BaseStream.Seek(FP(iFPi), SeekOrigin.Begin)
@@ -2057,8 +2048,6 @@ Public Class frmMain
                 bUFL = (iUP << 5) >> 5
                 ' Bit 4 (value 16) set means IFR, as written by CompileFP.
                 iACT = iUP >> 4
-                sACNum = CType(acts.Item(fpNum), String)
-                sRepeat = CStr(TNG) & "%"
                 sWkDays = ""
                 Select Case bUFL
                     Case 10 : sWkDays = "8 Week"
@@ -2086,10 +2075,8 @@ Public Class frmMain
                     Dim sTo As String
                     Dim sDepart As String
                     Dim sArrive As String
-                    Dim sFL As String
                     Dim bFN As Boolean
                     Dim bTNG As Boolean
-                    Dim bFixTime As Boolean
                     Dim iFlightLevel As Integer
                     Dim bit1 As Byte
                     Dim bit2 As Byte
@@ -2142,19 +2129,12 @@ Public Class frmMain
                     iFlightLevel = ((bit2 << 6) >> 6)
                     iFlightLevel = CInt((iFlightLevel << 8) + bit1)
                     bit1 = r.ReadByte
-                    sFN = bit1
-                    Dim sCompare As Integer = sFN
-                    sCompare = ((sCompare << 8) + bit2) >> 2
-                    sFN = sCompare.ToString
+                    Dim iFN As Integer = bit1
+                    iFN = ((iFN << 8) + bit2) >> 2
+                    sFN = iFN.ToString
                     Do Until sFN.Length >= 4
                         sFN = "0" + sFN
                     Loop
-                    If Not bFirst Then
-                        sHead = sDepart
-                        sFL = sFN
-                        sName = sTo
-                        bFirst = True
-                    End If
                     bit2 = r.ReadByte
                     ' In the top byte of the leg word, bit 0 is the "F" flag, bit 1 touch-and-go
                     ' and bit 7 the fixed "@" arrival.
@@ -2171,7 +2151,6 @@ Public Class frmMain
                     End If
 
                     If (bit2 >> 7) <> 0 Then
-                        bFixTime = True
                         sArrive = "@" & sArrive
                     End If
                     ReDim Preserve t_Leg(t_Leg.GetUpperBound(0) + 1)
@@ -2269,13 +2248,12 @@ Public Class frmMain
     End Sub
 
     Public Sub SaveOutputs()
-        Dim lb As ComboBox = txtOut
         ' The current folder goes to the top of the list only when it is not listed yet. Existing
         ' entries keep their place.
-        If lb.Text <> "" Then
-            If Not lb.Items.Contains(lb.Text) Then
+        If txtOut.Text <> "" Then
+            If Not txtOut.Items.Contains(txtOut.Text) Then
                 'Save most recent output to top of drop-down list
-                lb.Items.Insert(0, lb.Text)
+                txtOut.Items.Insert(0, txtOut.Text)
             End If
         End If
     End Sub

@@ -26,8 +26,8 @@ Module modFunctions
     ''' </summary>
     Public Function CalculateArrivalTimeFSX(CruiseSpeed As Integer, StartICAO As String, EndICAO As String, sDeptTime As String, iRepeat As Integer) As strucFSX_AI_Time
         Dim iDeptSeconds As Integer, iArrivalSeconds As UInteger, iDistance As Double, iHeading As Double
-        Dim Ap As New structAirports, StartP As GPoint, EndP As GPoint
-        Dim iDeptTimeStart, iDeptTimeEnd As UInteger, iTime As Double, strTemp As String
+        Dim StartP As GPoint, EndP As GPoint
+        Dim iDeptTimeStart, iDeptTimeEnd As UInteger, iTime As Double
 
         Dim iTimeShift As Long
         Dim iDeptTimeStartA As UInteger, iDeptTimeEndA As UInteger, iDeptTimeA As UInteger
@@ -83,9 +83,8 @@ Module modFunctions
 
         iDeptTimeA = iDeptTimeEnd - iDeptTimeStart
 
-        strTemp = iDeptTimeA.ToString
         ' The low half is always below 65536, so it fits a UShort.
-        iDeptTimeStartB = CType(Val(strTemp), UShort)
+        iDeptTimeStartB = CType(iDeptTimeA, UShort)
 
         ' Shifting a UShort left by 8 discards its high byte, so the shift back leaves only the
         ' low byte.
@@ -104,7 +103,7 @@ Module modFunctions
     ''' </summary>
     Public Function CalculateArrivalTimeFS9(CruiseSpeed As Integer, StartICAO As String, EndICAO As String, sDeptTime As String, iRepeat As Integer) As strucFS9_AI_Time
         Dim iDeptSeconds As Integer, iArrivalSeconds As UInteger, iDistance As Double, iHeading As Double
-        Dim Ap As New structAirports, StartP As GPoint, EndP As GPoint
+        Dim StartP As GPoint, EndP As GPoint
         Dim iDeptTimeStart As UShort, iDeptTimeEnd As Integer, iTime As Double
 
         Dim iTimeShift As Long
@@ -160,10 +159,8 @@ Module modFunctions
     ''' </summary>
     Public Sub DistanceAndHeading(StartP As GPoint, EndP As GPoint, ByRef Distance As Double, ByRef Heading As Double)
         'Reproduces a function in FSX Executables
-        Dim dDist, dHead, dRhumbDist, dPointFraction As Double
-        Dim MyStart, MyEnd As GPoint
-        Dim blnNorthFlag As Boolean, dC1 As Double, dStartLat, dStartLon, dEndLat, dEndLon As Double
-        Dim bReversed As Boolean
+        Dim dDist, dHead As Double
+        Dim dC1 As Double
 
         'Distance (result)
         dDist = (Math.Sin(StartP.dLat) * Math.Sin(EndP.dLat)) + _
@@ -303,11 +300,11 @@ Module modFunctions
     ''' string.
     ''' </summary>
     Public Function CalcFSXTime(sTime As String, Repeat As Integer) As strucFSX_AI_Time
-        Dim iDeptSeconds As Integer, iArrivalSeconds As Long
+        Dim iDeptSeconds As Integer
         Dim iDeptTimeEnd, iDeptTimeStart, iDeptTimeEndA As UInteger
 
         Dim iTimeShift As Long
-        Dim iDeptTimeEndB As UShort, iDeptTimeEndC As UInteger, strDeptTimeEndC As String
+        Dim iDeptTimeEndB As UShort, iDeptTimeEndC As UInteger
         Dim iDeptTimeStartA As UInteger
 
         Dim iDeptTimeStartB As UShort
@@ -331,8 +328,7 @@ Module modFunctions
 
         iDeptTimeEnd = iDeptTimeEndC - iDeptTimeStart
 
-        strDeptTimeEndC = iDeptTimeEnd.ToString
-        iDeptTimeStartB = CType(Val(strDeptTimeEndC), UShort)
+        iDeptTimeStartB = CType(iDeptTimeEnd, UShort)
 
         tAISort.Byte3 = CType(iDeptTimeEndB << 8 >> 8, Byte)
         tAISort.Byte4 = CType(iDeptTimeEndB >> 8, Byte)
@@ -351,7 +347,7 @@ Module modFunctions
         Dim iDeptTimeStart As UInteger, iDeptTimeEnd, iDeptTimeEndA As UInteger
 
         Dim iTimeShift As Long
-        Dim iDeptTimeEndB As UShort, iDeptTimeEndC As UInteger, strDeptTimeEndC As String
+        Dim iDeptTimeEndB As UShort, iDeptTimeEndC As UInteger
         Dim iDeptTimeStartA As UInteger, iDeptTimeHigh As UInteger
 
         Dim iDeptTimeStartB As UShort
@@ -376,8 +372,7 @@ Module modFunctions
 
         iDeptTimeEnd = iDeptTimeEndC - iDeptTimeHigh
 
-        strDeptTimeEndC = iDeptTimeEnd.ToString
-        iDeptTimeStartB = CType(Val(strDeptTimeEndC), UShort)
+        iDeptTimeStartB = CType(iDeptTimeEnd, UShort)
 
         tAISort.Byte3 = CType(iDeptTimeEndB << 8 >> 8, Byte)
         tAISort.Byte4 = CType(iDeptTimeEndB >> 8, Byte)
@@ -393,15 +388,13 @@ Module modFunctions
     ''' The FS9 16-bit encoding of a departure string, with no flight time added.
     ''' </summary>
     Public Function CalcFS9Time(sTime As String, Repeat As Integer) As strucFS9_AI_Time
-        Dim iDeptSeconds, iArrivalSeconds As Integer
-        Dim iDeptTimeStart, iDeptTimeEnd As UShort, iDeptTimeEndA As Integer
+        Dim iDeptSeconds As Integer
+        Dim iDeptTimeEndA As Integer
 
         Dim iTimeShift As Long
         Dim iTimeSumA As UShort
 
         Dim iDeptTimeStartA As UInteger
-
-        Dim iDeptTimeStartB As UShort
 
         Dim tAISort As New strucFS9_AI_Time
 
@@ -425,7 +418,6 @@ Module modFunctions
 
     Public Function CalcFS9TimeInt(iTime As UInteger, Repeat As Integer) As strucFS9_AI_Time
         Dim iDeptSeconds As Integer
-        Dim iDeptTimeStart As UShort
 
         Dim iTimeShift As Long
         Dim iTimeSumA As UShort
@@ -525,7 +517,7 @@ Module modFunctions
         sTime = sTime.Substring(sTime.IndexOf("/") + 1)
         If sTime.Length = 5 Then sTime = sTime + ":00"
 
-        arrTime = sTime.Split(CType(":", Char))
+        arrTime = sTime.Split(":"c)
         iHour = 0
         iMin = 0
         iSec = 0
@@ -733,7 +725,7 @@ Module modFunctions
         ' Skips a single-digit day and its '/'.
         If sTime.IndexOf("/") >= 0 Then sTime = sTime.Substring(2)
 
-        arrTime = sTime.Split(CType(":", Char))
+        arrTime = sTime.Split(":"c)
 
         ' A time without ':' is rejected.
         If arrTime.Length = 1 Then Return False
@@ -752,7 +744,6 @@ Module modFunctions
     End Function
 
     Public Function GetFSXPath() As String
-        Dim bNoError As Boolean = True
         Dim sValue, sSubKey, FSXPath As String
         sValue = ""
         FSXPath = ""
@@ -781,7 +772,6 @@ Module modFunctions
 
     End Function
     Public Function GetFS9Path() As String
-        Dim bNoError As Boolean = True
         Dim sValue, sSubKey, FS9Path As String
         sValue = ""
         FS9Path = ""
