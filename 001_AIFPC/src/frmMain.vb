@@ -1517,7 +1517,7 @@ Public Class frmMain
     ''' Copies a structure's marshalled layout into a byte array of Marshal.SizeOf bytes. The
     ''' unmanaged buffer is freed before returning.
     ''' </summary>
-    Private Function RawDeserilize(ByVal aObject As Object) As Byte()
+    Private Function RawSerialize(ByVal aObject As Object) As Byte()
         ' alocate ram at pointer 
         Dim iLen As Integer = Marshal.SizeOf(aObject)
         Dim pnt As IntPtr
@@ -2019,50 +2019,48 @@ Public Class frmMain
             For iFPi = 0 To FP.GetUpperBound(0)
                 tsProgress.Value = iFPi
                 tsProgress.Refresh()
-                Dim sWkDays As String
+                Dim sRepeat As String
                 Dim sRep As String
-                Dim sACT As String
+                Dim sReg As String
                 Dim sFM As String
                 r.BaseStream.Seek(FP(iFPi), SeekOrigin.Begin)
                 iFPPos = r.BaseStream.Position
-                ' The record holds an Int32 block size, then the plan number (read into
-                ' recordlen), then the aircraft type stored minus one (read into fpNum). After
-                ' them come 8 registration characters, the AI % byte and the repeat/IFR byte, then
-                ' legs up to blocksize bytes from the record start.
+                ' The record holds an Int32 block size, then the plan number, then the aircraft
+                ' type stored minus one. After them come 8 registration characters, the AI % byte
+                ' and the repeat/IFR byte, then legs up to blocksize bytes from the record start.
                 Dim blocksize As Integer = r.ReadInt32
-                Dim recordlen As Integer = r.ReadInt32
-                Dim fpNum As Integer = r.ReadInt32
+                Dim iFPNumber As Integer = r.ReadInt32
+                Dim iACType As Integer = r.ReadInt32
 
-                fpNum = fpNum + 1
+                iACType = iACType + 1
                 Dim chars() As Char = r.ReadChars(8)
-                sACT = ""
+                sReg = ""
                 For xt As Integer = 0 To 7
-                    If chars(xt) <> vbNullChar Then sACT = sACT & chars(xt)
+                    If chars(xt) <> vbNullChar Then sReg = sReg & chars(xt)
                 Next
-                Dim iUP As Byte = 0
-                Dim bUFL As Integer = 0
-                Dim iACT As Byte
-                ' TNG receives the AI percentage byte.
-                Dim TNG As Byte = r.ReadByte 'Read the PercentAI
-                iUP = r.ReadByte
-                bUFL = (iUP << 5) >> 5
+                Dim iRepeatIFR As Byte = 0
+                Dim iRepeat As Integer = 0
+                Dim iIFR As Byte
+                Dim iPercentAI As Byte = r.ReadByte
+                iRepeatIFR = r.ReadByte
+                iRepeat = (iRepeatIFR << 5) >> 5
                 ' Bit 4 (value 16) set means IFR, as written by CompileFP.
-                iACT = iUP >> 4
-                sWkDays = ""
-                Select Case bUFL
-                    Case 10 : sWkDays = "8 Week"
-                    Case 9 : sWkDays = "5 Week"
-                    Case 8 : sWkDays = "2 Week"
-                    Case 7 : sWkDays = "Week"
-                    Case 6 : sWkDays = "24h"
-                    Case 5 : sWkDays = "12h"
-                    Case 4 : sWkDays = "8h"
-                    Case 3 : sWkDays = "6h"
-                    Case 2 : sWkDays = "4h"
-                    Case 1 : sWkDays = "2h"
-                    Case 0 : sWkDays = "1h"
+                iIFR = iRepeatIFR >> 4
+                sRepeat = ""
+                Select Case iRepeat
+                    Case 10 : sRepeat = "8 Week"
+                    Case 9 : sRepeat = "5 Week"
+                    Case 8 : sRepeat = "2 Week"
+                    Case 7 : sRepeat = "Week"
+                    Case 6 : sRepeat = "24h"
+                    Case 5 : sRepeat = "12h"
+                    Case 4 : sRepeat = "8h"
+                    Case 3 : sRepeat = "6h"
+                    Case 2 : sRepeat = "4h"
+                    Case 1 : sRepeat = "2h"
+                    Case 0 : sRepeat = "1h"
                 End Select
-                If iACT = 0 Then
+                If iIFR = 0 Then
                     sRep = "VFR"
                 Else
                     sRep = "IFR"
@@ -2168,7 +2166,7 @@ Public Class frmMain
                 ' t_Leg is unused.
                 t_Leg(1).sFrom = t_Leg(t_Leg.GetUpperBound(0)).sTo
                 cLEGS = cLEGS + t_Leg.GetUpperBound(0)
-                file3.Write("AC#" & CStr(fpNum) & "," & sACT & "," & CStr(TNG) & "%," & sWkDays & "," & sRep)
+                file3.Write("AC#" & CStr(iACType) & "," & sReg & "," & CStr(iPercentAI) & "%," & sRepeat & "," & sRep)
                 'Write each leg; format is DEPART, ARRIVE, ALT = FLT NUM, Fn INDICATOR, TO ICAO CODE EG; DEPART, ARRIVE, ALT = FLT NUM, T/F, TO IACO CODE
                 For w As Integer = 1 To t_Leg.GetUpperBound(0)
                     file3.Write("," & t_Leg(w).sDept & ",")

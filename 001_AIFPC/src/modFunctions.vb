@@ -27,31 +27,31 @@ Module modFunctions
     Public Function CalculateArrivalTimeFSX(CruiseSpeed As Integer, StartICAO As String, EndICAO As String, sDeptTime As String, iRepeat As Integer) As strucFSX_AI_Time
         Dim iDeptSeconds As Integer, iArrivalSeconds As UInteger, iDistance As Double, iHeading As Double
         Dim StartP As GPoint, EndP As GPoint
-        Dim iDeptTimeStart, iDeptTimeEnd As UInteger, iTime As Double
+        Dim iHighBits, iArrival As UInteger, iTime As Double
 
         Dim iTimeShift As Long
-        Dim iDeptTimeStartA As UInteger, iDeptTimeEndA As UInteger, iDeptTimeA As UInteger
+        Dim iRepeatBits As UInteger, iPeriod As UInteger, iLowBits As UInteger
 
-        Dim iDeptTimeStartB As UShort, iDeptTimeStartC As UInteger
-        Dim iDeptTimeEndB As UShort
+        Dim iLowHalf As UShort, iDeptWord As UInteger
+        Dim iHighHalf As UShort
 
-        Dim tAISort As New strucFSX_AI_Time
+        Dim tTime As New strucFSX_AI_Time
 
         ' FSX times drop the seconds field, so only hours, minutes and the day prefix count here.
         iDeptSeconds = TimeStringToSeconds(sDeptTime, True)
 
-        iDeptTimeEndA = RepeatHours(iRepeat) * SECONDS_PER_HOUR
+        iPeriod = RepeatHours(iRepeat) * SECONDS_PER_HOUR
         ' The Long literal keeps the multiply out of Integer range. For example, 06:00 with a
         ' 24-hour period gives 21600 * 2^24 / 86400 = 0x400000.
-        iTimeShift = CType(Fix((iDeptSeconds * &H1000000L) / iDeptTimeEndA), Long)
+        iTimeShift = CType(Fix((iDeptSeconds * &H1000000L) / iPeriod), Long)
         ' This wraps a time that lies past the end of the period back into it. With a 1-hour
         ' period, 13:30 gives 13.5 periods, and the loop leaves only the fraction.
         Do While iTimeShift >= &H1000000
             iTimeShift -= &H1000000
         Loop
 
-        iDeptTimeStartA = iRepeat << 24
-        iDeptTimeStartC = iDeptTimeStartA Xor iTimeShift
+        iRepeatBits = iRepeat << 24
+        iDeptWord = iRepeatBits Xor iTimeShift
 
         ' A missing ICAO yields Nothing, which converts to a zeroed structAirports, so that
         ' airport is taken as 0°, 0°.
@@ -64,37 +64,37 @@ Module modFunctions
         iTime = CruiseSpeed / SECONDS_PER_HOUR
         iArrivalSeconds = CType(Fix(iDistance / iTime), UInteger)
         ' Every leg gets the fixed 15-minute ground time added on top of the flight time.
-        iDeptTimeEnd = CType(iDeptSeconds + CType(iArrivalSeconds, Long) + FS_FIXED_GROUND_TIME, UInteger)
+        iArrival = CType(iDeptSeconds + CType(iArrivalSeconds, Long) + FS_FIXED_GROUND_TIME, UInteger)
 
-        iDeptTimeEndA = RepeatHours(iRepeat) * SECONDS_PER_HOUR
-        iTimeShift = CType(Fix(iDeptTimeEnd * &H1000000L / iDeptTimeEndA), Long)
+        iPeriod = RepeatHours(iRepeat) * SECONDS_PER_HOUR
+        iTimeShift = CType(Fix(iArrival * &H1000000L / iPeriod), Long)
         Do While iTimeShift >= &H1000000
             iTimeShift -= &H1000000
         Loop
 
-        iDeptTimeStartA = iRepeat << 24
+        iRepeatBits = iRepeat << 24
         ' For example, index 6 with a shift of 0x400000 gives 0x06400000.
-        iDeptTimeEnd = iDeptTimeStartA + iTimeShift
+        iArrival = iRepeatBits + iTimeShift
 
         ' The high 16 bits go into Byte3 and Byte4, and the low 16 bits into Byte1 and Byte2. For
         ' 0x06400000 that gives Byte4 0x06, Byte3 0x40, and Byte1 and Byte2 both 0.
-        iDeptTimeEndB = iDeptTimeEnd >> 16
-        iDeptTimeStart = CInt(iDeptTimeEndB) << 16
+        iHighHalf = iArrival >> 16
+        iHighBits = CInt(iHighHalf) << 16
 
-        iDeptTimeA = iDeptTimeEnd - iDeptTimeStart
+        iLowBits = iArrival - iHighBits
 
         ' The low half is always below 65536, so it fits a UShort.
-        iDeptTimeStartB = CType(iDeptTimeA, UShort)
+        iLowHalf = CType(iLowBits, UShort)
 
         ' Shifting a UShort left by 8 discards its high byte, so the shift back leaves only the
         ' low byte.
-        tAISort.Byte3 = CType(iDeptTimeEndB << 8 >> 8, Byte)
-        tAISort.Byte4 = CType(iDeptTimeEndB >> 8, Byte)
+        tTime.Byte3 = CType(iHighHalf << 8 >> 8, Byte)
+        tTime.Byte4 = CType(iHighHalf >> 8, Byte)
 
-        tAISort.Byte1 = CType(iDeptTimeStartB << 8 >> 8, Byte)
-        tAISort.Byte2 = CType(iDeptTimeStartB >> 8, Byte)
+        tTime.Byte1 = CType(iLowHalf << 8 >> 8, Byte)
+        tTime.Byte2 = CType(iLowHalf >> 8, Byte)
 
-        Return tAISort
+        Return tTime
     End Function
 
     ''' <summary>
@@ -104,29 +104,29 @@ Module modFunctions
     Public Function CalculateArrivalTimeFS9(CruiseSpeed As Integer, StartICAO As String, EndICAO As String, sDeptTime As String, iRepeat As Integer) As strucFS9_AI_Time
         Dim iDeptSeconds As Integer, iArrivalSeconds As UInteger, iDistance As Double, iHeading As Double
         Dim StartP As GPoint, EndP As GPoint
-        Dim iDeptTimeStart As UShort, iDeptTimeEnd As Integer, iTime As Double
+        Dim iDeptWord As UShort, iArrival As Integer, iTime As Double
 
         Dim iTimeShift As Long
-        Dim iDeptTimeStartA As UInteger
+        Dim iPeriod As UInteger
 
-        Dim iDeptTimeStartB As UInteger, iDeptTimeEndB As UShort
+        Dim iRepeatBits As UInteger, iArrivalWord As UShort
 
-        Dim tAISort As New strucFS9_AI_Time
+        Dim tTime As New strucFS9_AI_Time
 
         ' Passing 0 keeps the seconds field, unlike the FSX path.
         iDeptSeconds = TimeStringToSeconds(sDeptTime, 0)
 
-        iDeptTimeStartA = RepeatHours(iRepeat) * SECONDS_PER_HOUR
+        iPeriod = RepeatHours(iRepeat) * SECONDS_PER_HOUR
         ' For example, 12:00 with a 24-hour period gives 43200 * 8192 / 86400 = 4096. With index 6
         ' the word is 49152 + 4096 = 0xD000.
-        iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iDeptTimeStartA), Long)
+        iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iPeriod), Long)
         Do While iTimeShift >= &H2000
             iTimeShift -= &H2000
         Loop
 
         ' The shift lies below 8192, so Xor with the index bits equals addition.
-        iDeptTimeStartB = iRepeat << 13
-        iDeptTimeStart = CType((iDeptTimeStartB Xor iTimeShift), UShort)
+        iRepeatBits = iRepeat << 13
+        iDeptWord = CType((iRepeatBits Xor iTimeShift), UShort)
 
         StartP = LatLonDegToRad(CType(hAirportHash(StartICAO), structAirports))
         EndP = LatLonDegToRad(CType(hAirportHash(EndICAO), structAirports))
@@ -134,23 +134,23 @@ Module modFunctions
         Call DistanceAndHeading(StartP, EndP, iDistance, iHeading)
         iTime = CruiseSpeed / SECONDS_PER_HOUR
         iArrivalSeconds = CType(Fix(iDistance / iTime), UInteger)
-        iDeptTimeEnd = CType(iDeptSeconds + iArrivalSeconds + FS_FIXED_GROUND_TIME, Integer)
+        iArrival = CType(iDeptSeconds + iArrivalSeconds + FS_FIXED_GROUND_TIME, Integer)
 
-        iDeptTimeStartA = RepeatHours(iRepeat) * SECONDS_PER_HOUR
-        iTimeShift = CType(Fix((iDeptTimeEnd * &H2000L) / iDeptTimeStartA), Long)
+        iPeriod = RepeatHours(iRepeat) * SECONDS_PER_HOUR
+        iTimeShift = CType(Fix((iArrival * &H2000L) / iPeriod), Long)
         Do While iTimeShift >= &H2000
             iTimeShift -= &H2000
         Loop
 
-        iDeptTimeStartB = iRepeat << 13
-        iDeptTimeEnd = CType((iDeptTimeStartB Xor iTimeShift), Integer)
+        iRepeatBits = iRepeat << 13
+        iArrival = CType((iRepeatBits Xor iTimeShift), Integer)
 
-        iDeptTimeEndB = CType(iDeptTimeEnd, UShort)
+        iArrivalWord = CType(iArrival, UShort)
 
-        tAISort.Byte1 = CType(iDeptTimeEndB << 8 >> 8, Byte)
-        tAISort.Byte2 = CType(iDeptTimeEndB >> 8, Byte)
+        tTime.Byte1 = CType(iArrivalWord << 8 >> 8, Byte)
+        tTime.Byte2 = CType(iArrivalWord >> 8, Byte)
 
-        Return tAISort
+        Return tTime
     End Function
 
     ''' <summary>
@@ -301,42 +301,42 @@ Module modFunctions
     ''' </summary>
     Public Function CalcFSXTime(sTime As String, Repeat As Integer) As strucFSX_AI_Time
         Dim iDeptSeconds As Integer
-        Dim iDeptTimeEnd, iDeptTimeStart, iDeptTimeEndA As UInteger
+        Dim iLowBits, iHighBits, iPeriod As UInteger
 
         Dim iTimeShift As Long
-        Dim iDeptTimeEndB As UShort, iDeptTimeEndC As UInteger
-        Dim iDeptTimeStartA As UInteger
+        Dim iHighHalf As UShort, iWord As UInteger
+        Dim iRepeatBits As UInteger
 
-        Dim iDeptTimeStartB As UShort
+        Dim iLowHalf As UShort
 
-        Dim tAISort As New strucFSX_AI_Time
+        Dim tTime As New strucFSX_AI_Time
 
 
         iDeptSeconds = TimeStringToSeconds(sTime, True)
 
-        iDeptTimeEndA = RepeatHours(Repeat) * SECONDS_PER_HOUR
-        iTimeShift = CType(Fix((iDeptSeconds * &H1000000L) / iDeptTimeEndA), Long)
+        iPeriod = RepeatHours(Repeat) * SECONDS_PER_HOUR
+        iTimeShift = CType(Fix((iDeptSeconds * &H1000000L) / iPeriod), Long)
         Do While iTimeShift >= &H1000000
             iTimeShift -= &H1000000
         Loop
 
-        iDeptTimeStartA = Repeat << 24
-        iDeptTimeEndC = iDeptTimeStartA + iTimeShift
+        iRepeatBits = Repeat << 24
+        iWord = iRepeatBits + iTimeShift
 
-        iDeptTimeEndB = iDeptTimeEndC >> 16
-        iDeptTimeStart = CInt(iDeptTimeEndB) << 16
+        iHighHalf = iWord >> 16
+        iHighBits = CInt(iHighHalf) << 16
 
-        iDeptTimeEnd = iDeptTimeEndC - iDeptTimeStart
+        iLowBits = iWord - iHighBits
 
-        iDeptTimeStartB = CType(iDeptTimeEnd, UShort)
+        iLowHalf = CType(iLowBits, UShort)
 
-        tAISort.Byte3 = CType(iDeptTimeEndB << 8 >> 8, Byte)
-        tAISort.Byte4 = CType(iDeptTimeEndB >> 8, Byte)
+        tTime.Byte3 = CType(iHighHalf << 8 >> 8, Byte)
+        tTime.Byte4 = CType(iHighHalf >> 8, Byte)
 
-        tAISort.Byte1 = CType(iDeptTimeStartB << 8 >> 8, Byte)
-        tAISort.Byte2 = CType(iDeptTimeStartB >> 8, Byte)
+        tTime.Byte1 = CType(iLowHalf << 8 >> 8, Byte)
+        tTime.Byte2 = CType(iLowHalf >> 8, Byte)
 
-        Return tAISort
+        Return tTime
 
     End Function
 
@@ -344,43 +344,43 @@ Module modFunctions
     ''' The same encoding as CalcFSXTime, taking seconds directly.
     ''' </summary>
     Public Function CalcFSXTimeInt(iTime As UInteger, Repeat As Integer) As strucFSX_AI_Time
-        Dim iDeptTimeStart As UInteger, iDeptTimeEnd, iDeptTimeEndA As UInteger
+        Dim iSeconds As UInteger, iLowBits, iPeriod As UInteger
 
         Dim iTimeShift As Long
-        Dim iDeptTimeEndB As UShort, iDeptTimeEndC As UInteger
-        Dim iDeptTimeStartA As UInteger, iDeptTimeHigh As UInteger
+        Dim iHighHalf As UShort, iWord As UInteger
+        Dim iRepeatBits As UInteger, iHighBits As UInteger
 
-        Dim iDeptTimeStartB As UShort
+        Dim iLowHalf As UShort
 
-        Dim tAISort As New strucFSX_AI_Time
+        Dim tTime As New strucFSX_AI_Time
 
-        iDeptTimeStart = iTime
+        iSeconds = iTime
         ' Only one week is removed here; the modulo loop below folds the rest into the period.
-        If iDeptTimeStart > SECONDS_PER_WEEK Then iDeptTimeStart -= SECONDS_PER_WEEK
+        If iSeconds > SECONDS_PER_WEEK Then iSeconds -= SECONDS_PER_WEEK
 
-        iDeptTimeEndA = RepeatHours(Repeat) * SECONDS_PER_HOUR
-        iTimeShift = CType(Fix((iDeptTimeStart * &H1000000L) / iDeptTimeEndA), Long)
+        iPeriod = RepeatHours(Repeat) * SECONDS_PER_HOUR
+        iTimeShift = CType(Fix((iSeconds * &H1000000L) / iPeriod), Long)
         Do While iTimeShift >= &H1000000
             iTimeShift -= &H1000000
         Loop
 
-        iDeptTimeStartA = Repeat << 24
-        iDeptTimeEndC = iDeptTimeStartA + iTimeShift
+        iRepeatBits = Repeat << 24
+        iWord = iRepeatBits + iTimeShift
 
-        iDeptTimeEndB = iDeptTimeEndC >> 16
-        iDeptTimeHigh = CInt(iDeptTimeEndB) << 16
+        iHighHalf = iWord >> 16
+        iHighBits = CInt(iHighHalf) << 16
 
-        iDeptTimeEnd = iDeptTimeEndC - iDeptTimeHigh
+        iLowBits = iWord - iHighBits
 
-        iDeptTimeStartB = CType(iDeptTimeEnd, UShort)
+        iLowHalf = CType(iLowBits, UShort)
 
-        tAISort.Byte3 = CType(iDeptTimeEndB << 8 >> 8, Byte)
-        tAISort.Byte4 = CType(iDeptTimeEndB >> 8, Byte)
+        tTime.Byte3 = CType(iHighHalf << 8 >> 8, Byte)
+        tTime.Byte4 = CType(iHighHalf >> 8, Byte)
 
-        tAISort.Byte1 = CType(iDeptTimeStartB << 8 >> 8, Byte)
-        tAISort.Byte2 = CType(iDeptTimeStartB >> 8, Byte)
+        tTime.Byte1 = CType(iLowHalf << 8 >> 8, Byte)
+        tTime.Byte2 = CType(iLowHalf >> 8, Byte)
 
-        Return tAISort
+        Return tTime
 
     End Function
 
@@ -389,30 +389,30 @@ Module modFunctions
     ''' </summary>
     Public Function CalcFS9Time(sTime As String, Repeat As Integer) As strucFS9_AI_Time
         Dim iDeptSeconds As Integer
-        Dim iDeptTimeEndA As Integer
+        Dim iPeriod As Integer
 
         Dim iTimeShift As Long
-        Dim iTimeSumA As UShort
+        Dim iWord As UShort
 
-        Dim iDeptTimeStartA As UInteger
+        Dim iRepeatBits As UInteger
 
-        Dim tAISort As New strucFS9_AI_Time
+        Dim tTime As New strucFS9_AI_Time
 
         iDeptSeconds = TimeStringToSeconds(sTime, 0)
 
-        iDeptTimeEndA = RepeatHours(Repeat) * SECONDS_PER_HOUR
-        iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iDeptTimeEndA), Long)
+        iPeriod = RepeatHours(Repeat) * SECONDS_PER_HOUR
+        iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iPeriod), Long)
         Do While iTimeShift >= &H2000
             iTimeShift -= &H2000
         Loop
 
-        iDeptTimeStartA = Repeat << 13
-        iTimeSumA = CType(iDeptTimeStartA + iTimeShift, UShort)
+        iRepeatBits = Repeat << 13
+        iWord = CType(iRepeatBits + iTimeShift, UShort)
 
-        tAISort.Byte1 = CType(iTimeSumA << 8 >> 8, Byte)
-        tAISort.Byte2 = CType(iTimeSumA >> 8, Byte)
+        tTime.Byte1 = CType(iWord << 8 >> 8, Byte)
+        tTime.Byte2 = CType(iWord >> 8, Byte)
 
-        Return tAISort
+        Return tTime
 
     End Function
 
@@ -420,30 +420,30 @@ Module modFunctions
         Dim iDeptSeconds As Integer
 
         Dim iTimeShift As Long
-        Dim iTimeSumA As UShort
+        Dim iWord As UShort
 
-        Dim iDeptTimeStartA As UInteger
+        Dim iRepeatBits As UInteger
 
-        Dim iDeptTimeStartB As UInteger
+        Dim iPeriod As UInteger
 
-        Dim tAISort As New strucFS9_AI_Time
+        Dim tTime As New strucFS9_AI_Time
 
         iDeptSeconds = CType(iTime, Integer)
         If iDeptSeconds > SECONDS_PER_WEEK Then iDeptSeconds -= SECONDS_PER_WEEK
 
-        iDeptTimeStartB = RepeatHours(Repeat) * SECONDS_PER_HOUR
-        iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iDeptTimeStartB), Long)
+        iPeriod = RepeatHours(Repeat) * SECONDS_PER_HOUR
+        iTimeShift = CType(Fix((iDeptSeconds * &H2000L) / iPeriod), Long)
         Do While iTimeShift >= &H2000
             iTimeShift -= &H2000
         Loop
 
-        iDeptTimeStartA = Repeat << 13
-        iTimeSumA = CType(iDeptTimeStartA + iTimeShift, UShort)
+        iRepeatBits = Repeat << 13
+        iWord = CType(iRepeatBits + iTimeShift, UShort)
 
-        tAISort.Byte1 = CType(iTimeSumA << 8 >> 8, Byte)
-        tAISort.Byte2 = CType(iTimeSumA >> 8, Byte)
+        tTime.Byte1 = CType(iWord << 8 >> 8, Byte)
+        tTime.Byte2 = CType(iWord >> 8, Byte)
 
-        Return tAISort
+        Return tTime
 
     End Function
 
