@@ -23,9 +23,9 @@ Public Class Form1
     ''' </summary>
     Private Sub BRALAVELSetup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim szInitFile As String
-        Dim iComma As Integer
-        Dim iQSearch As Integer
-        Dim iQComma As Integer
+        Dim iValueEnd As Integer
+        Dim iFolderPos As Integer
+        Dim iVersionPos As Integer
 
         szInitFile = ""
         If Not My.Computer.FileSystem.FileExists("BRALAVEL Custom AI Setup.ini") Then
@@ -35,25 +35,25 @@ Public Class Form1
             ' A value runs from just after its '=' up to the next carriage return, or to the end
             ' of the text. For "AircraftFolder=C:\AI" followed by CR, '=' is at position 15, so
             ' the value starts at 16 and its length is the CR position minus 16.
-            iQSearch = InStr(sr, "AircraftFolder=")
-            iQComma = InStr(sr, "FSVersion=")
-            If iQSearch <= 0 Or iQComma <= 0 Then
+            iFolderPos = InStr(sr, "AircraftFolder=")
+            iVersionPos = InStr(sr, "FSVersion=")
+            If iFolderPos <= 0 Or iVersionPos <= 0 Then
                 szInitFile = "corrupted"
             Else
-                iQSearch = InStr(iQSearch, sr, "=") + 1
-                iComma = InStr(iQSearch, sr, vbCr)
-                If iComma = 0 Then
+                iFolderPos = InStr(iFolderPos, sr, "=") + 1
+                iValueEnd = InStr(iFolderPos, sr, vbCr)
+                If iValueEnd = 0 Then
                     ' No CR after the value: the sentinel Len+1 makes Mid take everything to the
                     ' end of the text.
-                    iComma = Len(sr) + 1
+                    iValueEnd = Len(sr) + 1
                 End If
-                szAircraftFolder = Mid(sr, iQSearch, iComma - iQSearch)
-                iQComma = InStr(iQComma, sr, "=") + 1
-                iComma = InStr(iQComma, sr, vbCr)
-                If iComma = 0 Then
-                    iComma = Len(sr) + 1
+                szAircraftFolder = Mid(sr, iFolderPos, iValueEnd - iFolderPos)
+                iVersionPos = InStr(iVersionPos, sr, "=") + 1
+                iValueEnd = InStr(iVersionPos, sr, vbCr)
+                If iValueEnd = 0 Then
+                    iValueEnd = Len(sr) + 1
                 End If
-                szFSVersion = Mid(sr, iQComma, iComma - iQComma)
+                szFSVersion = Mid(sr, iVersionPos, iValueEnd - iVersionPos)
             End If
             ' This also runs when the keys were found, so an existing folder and a known version
             ' are both required.
@@ -74,9 +74,6 @@ Public Class Form1
     End Sub
 
     Private Function CheckFiles() As Boolean
-        Dim szMsg As String
-
-        szMsg = ""
         ' Each traffic category name appears in every file name, combined with the FS version read
         ' at load. If any one file is absent, the user is asked whether to continue anyway.
         If Not My.Computer.FileSystem.FileExists("Traffic Files/Traffic_BRALAVEL (Airline)_" & szFSVersion & ".bgl") Or _
@@ -188,9 +185,6 @@ Public Class Form1
     Private Sub chkHTAI_Clicked(ByVal sender As System.Object, _
                                 ByVal e As System.EventArgs) _
                         Handles chkHTAI.Click
-        Dim szMsg As String
-
-        szMsg = ""
         If chkHTAI.Checked And txtPath_HTAI.Text = "" Then
             txtPath_HTAI.Text = GetRegItem _
                      ("Microsoft\\Windows\\CurrentVersion\\Uninstall\HTAI Models Cessna Single-Engine Props", _
@@ -231,7 +225,7 @@ Public Class Form1
     ''' <summary>
     ''' Validating on LostFocus covers paths typed by hand as well as paths chosen with Find.
     ''' </summary>
-    Private Sub btnFind_HTAI_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPath_HTAI.LostFocus
+    Private Sub txtPath_HTAI_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPath_HTAI.LostFocus
 
         CheckPath_HTAI()
     End Sub
@@ -342,12 +336,10 @@ Public Class Form1
         ' Saving runs before the deletion below, so the current scenery files are copied back into
         ' "Traffic Files" before they are removed.
         If ChkSave.Checked Then
-            Dim strFile As String
             For Each trFileName In My.Computer.FileSystem.GetFiles( _
             "scenery", FileIO.SearchOption.SearchTopLevelOnly, "Traffic_BRALAVEL *.bgl")
-                strFile = trFileName
-                My.Computer.FileSystem.CopyFile(strFile, _
-                    "Traffic Files" & Mid(strFile, InStrRev(LCase(strFile), IO.Path.DirectorySeparatorChar & "scenery") + 8), True)
+                My.Computer.FileSystem.CopyFile(trFileName, _
+                    "Traffic Files" & Mid(trFileName, InStrRev(LCase(trFileName), IO.Path.DirectorySeparatorChar & "scenery") + 8), True)
             Next
         End If
         ' With traffic disabled, only the save step runs and the scenery folder is left as it is.
