@@ -170,7 +170,7 @@ Public Class Form1
       ByVal strPath_FS As String, ByVal strFS As String)
         ' Handles the case when a check box has been clicked
         Dim pthBRALAVEL_AI As String
-        Dim pthBRALAVEL_AI_csv As String
+        Dim pthBRALAVEL_AI_ini As String
 
         If (chkPath_AI) Then
             If (strPath_FS = "") Then
@@ -178,10 +178,10 @@ Public Class Form1
             ElseIf strPath_AI = "" Then
                 pthBRALAVEL_AI = ""
 
-                For Each pthBRALAVEL_AI_csv In My.Computer.FileSystem.GetFiles(strPath_FS & "\Addon Scenery", _
+                For Each pthBRALAVEL_AI_ini In My.Computer.FileSystem.GetFiles(strPath_FS & "\Addon Scenery", _
                   FileIO.SearchOption.SearchAllSubDirectories, "BRALAVEL Custom AI Setup.ini")
                     If pthBRALAVEL_AI = "" Then
-                        pthBRALAVEL_AI = pthBRALAVEL_AI_csv
+                        pthBRALAVEL_AI = pthBRALAVEL_AI_ini
                     Else
                         ' "#" marks a second match. The search stops and strPath_AI stays empty,
                         ' so HandleEnables will uncheck the box.
